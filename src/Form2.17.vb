@@ -1,0 +1,331 @@
+Imports System.IO.Ports
+
+
+Partial Public Class Form2
+    Inherits System.Windows.Forms.Form
+
+    Private Sub InsBType_SelectedIndexChanged(sender As Object, e As EventArgs)
+
+        Dim tselected As Integer = sender.SelectedIndex
+
+        Dim InsBPreset As ComboBox = InsBPanel.GetControlFromPosition(2, 0)
+        InsBPreset.Items.Clear()
+        Dim column As Integer
+        ' PartNo -1 selects the common insertion block (address 30 44, list column 6). Any other
+        ' value selects the part's own block at 31 30+PartNo, using column 5.
+        If PartNo = -1 Then
+            column = 6
+        Else
+            column = 5
+        End If
+
+        For Each arr As Array In f1.EffectParam
+
+            If Integer.Parse(arr(column)) = tselected And arr(8) = "Type" Then
+                Dim tidx As Integer = Integer.Parse(arr(0))
+                Dim tmsb As Integer = Integer.Parse(arr(1))
+            End If
+
+            If Integer.Parse(arr(column)) = tselected And arr(8) = "Preset" Then
+                InsBPreset.Items.Add(arr(10))
+            End If
+
+        Next
+
+        ' This fires InsBPreset_SelectedIndexChanged, so picking a type also sends preset 0. The
+        ' type needs at least one Preset row, or setting index 0 throws.
+        InsBPreset.SelectedIndex = 0
+
+    End Sub
+
+    Private Sub InsBPreset_SelectedIndexChanged(sender As Object, e As EventArgs)
+
+        Dim tselected As Integer = sender.SelectedIndex
+        Dim pmsb As Integer
+        Dim plsb As Integer
+
+        Dim InsBPartType As ComboBox = InsBPanel.GetControlFromPosition(1, 0)
+        Dim tmp As Integer = InsBPartType.SelectedIndex
+
+        Dim column As Integer
+        If PartNo = -1 Then
+            column = 6
+        Else
+            column = 5
+        End If
+
+        For Each arr As Array In f1.EffectParam
+
+            If Integer.Parse(arr(column)) = tmp And arr(8) = "Type" Then
+                pmsb = Integer.Parse(arr(0))
+                plsb = Integer.Parse(arr(1))
+            End If
+
+        Next
+        Dim sdata(2) As Byte
+        sdata(0) = pmsb
+        sdata(1) = plsb
+        If PartNo = -1 Then
+            f1.PutSysParam(&H30, &H44, &H0, sdata, 2)
+            f1.PutSysParamMem(-1, &H30, &H44, &H0, sdata, 2)
+            ' sdata is reused. Only byte 0 matters for this one-byte preset write.
+            sdata(0) = tselected
+            f1.PutSysParam(&H30, &H44, &H2, sdata, 1)
+            f1.PutSysParamMem(-1, &H30, &H44, &H2, sdata, 1)
+            ' Same pause and read-back as for reverb, so the local copy holds the preset's
+            ' parameter values.
+            System.Threading.Thread.Sleep(50)
+            For column = 0 To 23
+                f1.GetSysParam(&H30, &H44, 3 + column * 2, sdata, 2)
+                f1.PutSysParamMem(-1, &H30, &H44, 3 + column * 2, sdata, 2)
+            Next
+        Else
+            f1.PutSysParam(&H31, &H30 + PartNo, &H0, sdata, 2)
+            f1.PutSysParamMem(PartNo, &H31, &H30 + PartNo, &H0, sdata, 2)
+            sdata(0) = tselected
+            f1.PutSysParam(&H31, &H30 + PartNo, &H2, sdata, 1)
+            f1.PutSysParamMem(PartNo, &H31, &H30 + PartNo, &H2, sdata, 1)
+            System.Threading.Thread.Sleep(50)
+            For column = 0 To 23
+                f1.GetSysParam(&H31, &H30 + PartNo, 3 + column * 2, sdata, 2)
+                f1.PutSysParamMem(PartNo, &H31, &H30 + PartNo, 3 + column * 2, sdata, 2)
+            Next
+        End If
+        DispInsB()
+    End Sub
+
+    Private Sub BNumUpDown_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
+
+        Dim index As Integer
+        Dim tvalue As Integer = e.Value
+        ' The knob's position in the array is its parameter number. For example, index 5 writes
+        ' address 13.
+        index = Array.IndexOf(BNumUpDown, sender)
+        Dim sdata(2) As Byte
+        ' Each value is split into two 7-bit bytes, high part first. For example, 300 becomes 2
+        ' and 44. Values stay below 16384.
+        sdata(0) = Int(tvalue / 128)
+        sdata(1) = tvalue Mod 128
+        If PartNo = -1 Then
+            f1.PutSysParam(&H30, &H44, 3 + index * 2, sdata, 2)
+            f1.PutSysParamMem(-1, &H30, &H44, 3 + index * 2, sdata, 2)
+        Else
+            f1.PutSysParam(&H31, &H30 + PartNo, 3 + index * 2, sdata, 2)
+            f1.PutSysParamMem(PartNo, &H31, &H30 + PartNo, 3 + index * 2, sdata, 2)
+        End If
+    End Sub
+
+    Private Sub DispRev()
+        RevPanel.Controls.Clear()
+        Dim idx2 As Integer
+        Dim addr() As Byte = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H30, &H41, &H0}
+        ' A negative result means the header is not in the first RecvLenC bytes of the dump.
+        Dim Ite As Integer = f1.ByteSearch(f1.DumpC, RecvLenC, addr, 11, 0)
+        If Ite < 0 Then
+            MsgBox("Rev Data Not found")
+            Exit Sub
+        End If
+        ' Skip the 11-byte header. From here, the offset equals the parameter address: 0 is the
+        ' type MSB, 1 the LSB, 2 the preset, 3 to 50 are 24 two-byte values, and 70 (&H46) is the
+        ' on/off flag.
+        Ite += 11
+        Dim msb As Integer = f1.DumpC(Ite)
+        f1.RevTypeCat = msb
+        Dim lsb As Integer = f1.DumpC(Ite + 1)
+        f1.RevType = lsb
+        Dim prs As Integer = f1.DumpC(Ite + 2)
+        If f1.DumpC(Ite + 70) = 1 Then
+            ' Setting Checked raises IsRevOn_CheckedChanged when the state changes. That writes
+            ' the flag back out.
+            IsRevOn.Checked = True
+        Else
+            IsRevOn.Checked = False
+        End If
+
+        RevPanel.Controls.Clear()
+        Dim tmp As Integer
+
+        Dim sync As New ComboBox
+        sync.Width = 200
+        Dim preset As New ComboBox
+        For Each arr As Array In f1.EffectParam
+            If Integer.Parse(arr(2)) >= 0 And arr(8) = "Type" Then
+                sync.Items.Add(arr(10) + " " + arr(11))
+                If Integer.Parse(arr(0)) = msb And Integer.Parse(arr(1)) = lsb Then
+                    tmp = Integer.Parse(arr(2))
+                    f1.RevTypeName = arr(11)
+                End If
+            End If
+
+            If Integer.Parse(arr(0)) = msb And Integer.Parse(arr(1)) = lsb And arr(8) = "Preset" Then
+                preset.Items.Add(arr(10))
+            End If
+        Next
+
+        ' tmp stays 0 when no row matches the dumped MSB/LSB. The index only lines up if arr(2) of
+        ' the listed Type rows counts up from 0 in table order.
+        sync.SelectedIndex = tmp
+        sync.DropDownStyle = ComboBoxStyle.DropDownList
+        RevPanel.Controls.Add(sync, 1, 0)
+        ' Handlers are attached after SelectedIndex is set, so filling the panel sends nothing to
+        ' the instrument.
+        AddHandler sync.SelectedIndexChanged, AddressOf RevType_SelectedIndexChanged
+        preset.SelectedIndex = prs
+        preset.DropDownStyle = ComboBoxStyle.DropDownList
+        RevPanel.Controls.Add(preset, 2, 0)
+        AddHandler preset.SelectedIndexChanged, AddressOf RevPreset_SelectedIndexChanged
+
+        For idx2 = 0 To 23
+            For Each arr As Array In f1.EffectParam
+                If Integer.Parse(arr(0)) = msb And Integer.Parse(arr(1)) = lsb And arr(8) = "Param" And Integer.Parse(arr(9)) = idx2 Then
+                    Dim l1 As New Label
+                    l1.Text = (idx2 + 1).ToString
+                    RevPanel.Controls.Add(l1, 0, idx2 + 1)
+
+                    Dim revType As New Label
+                    revType.Width = 215
+                    revType.TextAlign = ContentAlignment.MiddleLeft
+                    revType.BorderStyle = BorderStyle.Fixed3D
+                    ' Rows longer than 13 fields carry a display kind in arr(13). Linear rows also
+                    ' show their range from arr(14) and arr(15).
+                    If arr.Length > 13 Then
+                        If arr(13) = "Linear" Then
+                            revType.Text = arr(10) + " " + arr(11) + "-" + arr(12) + "([" + arr(14) + "]-[" + arr(15) + "])"
+                        Else
+                            revType.Text = arr(10) + " " + arr(11) + "-" + arr(12)
+                        End If
+
+                    Else
+                        revType.Text = arr(10) + " " + arr(11) + "-" + arr(12)
+                    End If
+                    RevPanel.Controls.Add(revType, 1, idx2 + 1)
+                    f1.RevParamName(idx2) = arr(10)
+                    ' Dry/Wet parameters get a label instead of a knob. Their RevNumUpDown slot is
+                    ' left unassigned.
+                    If arr(10).IndexOf("Dry/Wet", StringComparison.OrdinalIgnoreCase) < 0 Then
+                        Dim v2t As CustomKnob.v2tDelegate
+                        If arr.Length > 13 Then
+
+                            Select Case arr(13)
+                                Case "%"
+                                    v2t = AddressOf V2TPercent
+                                Case "T3"
+                                    v2t = AddressOf V2TT3
+                                Case "T4"
+                                    v2t = AddressOf V2TT4
+                                Case "T5"
+                                    v2t = AddressOf V2TT5
+                                Case "Enum"
+                                    v2t = AddressOf V2TEnum
+                                Case "Linear"
+                                    v2t = AddressOf V2TLinear
+                                Case "DW"
+                                    v2t = AddressOf V2TDW
+                                Case "Tone"
+                                    v2t = AddressOf k2tone2
+                                Case "Pan"
+                                    v2t = AddressOf V2Pan
+                                Case Else
+                                    v2t = Nothing
+                            End Select
+                            RevNumUpDown(idx2) = New CustomKnob(150, 28, Integer.Parse(arr(11)), Integer.Parse(arr(12)), Color.Maroon, Color.White, Color.Pink, v2t, arr)
+                        Else
+                            v2t = Nothing
+                            RevNumUpDown(idx2) = New CustomKnob(150, 28, Integer.Parse(arr(11)), Integer.Parse(arr(12)), Color.Navy, Color.White, Color.ForestGreen, v2t, arr)
+                        End If
+
+                        ' This rebuilds the knob value from the two 7-bit bytes. For example,
+                        ' bytes 2 and 44 give 2*128+44 = 300. Each offset from Ite equals the
+                        ' address used when writing, 3+idx2*2.
+                        RevNumUpDown(idx2).Value = f1.DumpC(Ite + 3 + idx2 * 2) * 128 + f1.DumpC(Ite + 4 + idx2 * 2)
+                        RevPanel.Controls.Add(RevNumUpDown(idx2), 2, idx2 + 1)
+                        ' This is attached after Value is set, so loading the dump value does not
+                        ' echo a write.
+                        AddHandler RevNumUpDown(idx2).ValueChanged, AddressOf RevNumUpDown_ValueChanged
+                    Else
+                        Dim nola As New Label
+                        nola.Text = "Not Available"
+                        RevPanel.Controls.Add(nola, 2, idx2 + 1)
+                    End If
+                End If
+            Next
+        Next
+    End Sub
+
+    Private Sub IsRevOn_CheckedChanged(sender As Object, e As EventArgs) Handles IsRevOn.CheckedChanged
+        Dim sdata(2) As Byte
+        ' Unchecked is 0 and Checked is 1, which matches the dump flag tested in DispRev.
+        sdata(0) = CInt(IsRevOn.CheckState)
+        f1.PutSysParam(&H30, &H41, &H46, sdata, 1)
+        f1.PutSysParamMem(-1, &H30, &H41, &H46, sdata, 1)
+    End Sub
+
+    Private Sub RevType_SelectedIndexChanged(sender As Object, e As EventArgs)
+
+        Dim tselected As Integer = sender.SelectedIndex
+
+        Dim RevPreset As ComboBox = RevPanel.GetControlFromPosition(2, 0)
+        RevPreset.Items.Clear()
+        For Each arr As Array In f1.EffectParam
+            If Integer.Parse(arr(2)) = tselected And arr(8) = "Type" Then
+                Dim tidx As Integer = Integer.Parse(arr(0))
+                Dim tmsb As Integer = Integer.Parse(arr(1))
+            End If
+            If Integer.Parse(arr(2)) = tselected And arr(8) = "Preset" Then
+                RevPreset.Items.Add(arr(10))
+            End If
+        Next
+        ' This fires RevPreset_SelectedIndexChanged, so changing the type also sends preset 0. The
+        ' type needs at least one Preset row.
+        RevPreset.SelectedIndex = 0
+    End Sub
+
+    Private Sub RevPreset_SelectedIndexChanged(sender As Object, e As EventArgs)
+
+        Dim tselected As Integer = sender.SelectedIndex
+        Dim pmsb As Integer
+        Dim plsb As Integer
+
+        Dim RevType As ComboBox = RevPanel.GetControlFromPosition(1, 0)
+        Dim tmp As Integer = RevType.SelectedIndex
+
+        For Each arr As Array In f1.EffectParam
+
+            If Integer.Parse(arr(2)) = tmp And arr(8) = "Type" Then
+                pmsb = Integer.Parse(arr(0))
+                plsb = Integer.Parse(arr(1))
+            End If
+
+        Next
+        Dim sdata(2) As Byte
+        sdata(0) = pmsb
+        sdata(1) = plsb
+        f1.PutSysParam(&H30, &H41, &H0, sdata, 2)
+        f1.PutSysParamMem(-1, &H30, &H41, &H0, sdata, 2)
+        sdata(0) = tselected
+        f1.PutSysParam(&H30, &H41, &H2, sdata, 1)
+        f1.PutSysParamMem(-1, &H30, &H41, &H2, sdata, 1)
+        ' Pause before reading back, so the 24 values fetched belong to the newly chosen preset.
+        ' The read-back then overwrites the local copy before the panel is redrawn.
+        System.Threading.Thread.Sleep(50)
+        For column As Integer = 0 To 23
+            f1.GetSysParam(&H30, &H41, 3 + column * 2, sdata, 2)
+            f1.PutSysParamMem(-1, &H30, &H41, 3 + column * 2, sdata, 2)
+        Next
+        DispRev()
+    End Sub
+
+    Private Sub RevNumUpDown_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
+
+        Dim index As Integer
+        Dim tvalue As Integer = e.Value
+        ' The position in RevNumUpDown gives the address 3+index*2.
+        index = Array.IndexOf(RevNumUpDown, sender)
+        Dim sdata(2) As Byte
+        sdata(0) = Int(tvalue / 128)
+        sdata(1) = tvalue Mod 128
+        f1.PutSysParam(&H30, &H41, 3 + index * 2, sdata, 2)
+        f1.PutSysParamMem(-1, &H30, &H41, 3 + index * 2, sdata, 2)
+    End Sub
+
+End Class
