@@ -22,7 +22,7 @@ Public Class Form1
 
     Public Declare Function MIDIOut_GetDeviceNum Lib "MIDIIO.dll" () As Integer
     Public Declare Function MIDIOut_GetDeviceName Lib "MIDIIO.dll" Alias "MIDIOut_GetDeviceNameA" (lID As Integer, ByRef pszDeviceName As String, lLen As Integer) As Integer
-    Public Declare Function MIDIOut_Open Lib "MIDIIO.dll" Alias "MIDIOut_OpenA" (ByRef pszDeviceName As String) As Integer
+    Public Declare Function MIDIOut_Open Lib "MIDIIO.dll" Alias "MIDIOut_OpenA" (<MarshalAs(UnmanagedType.LPStr)> pszDeviceName As String) As Integer
     Public Declare Function MIDIOut_Close Lib "MIDIIO.dll" (pMIDIOut As Integer) As Integer
     Public Declare Function MIDIOut_Reopen Lib "MIDIIO.dll" Alias "MIDIOut_ReopenA" (pMIDIOut As Integer, ByRef pszDeviceName As String) As Integer
     Public Declare Function MIDIOut_Reset Lib "MIDIIO.dll" (pMIDIOut As Integer) As Integer
@@ -32,8 +32,8 @@ Public Class Form1
     Public Declare Function MIDIOut_GetThisDeviceName Lib "MIDIIO.dll" Alias "MIDIOut_GetThisDeviceNameA" (pMIDIOut As Integer, ByRef pszDeviceName As String, lLen As Integer) As Integer
 
     Public Declare Function MIDIIn_GetDeviceNum Lib "MIDIIO.dll" () As Integer
-    Public Declare Function MIDIIn_GetDeviceName Lib "MIDIIO.dll" Alias "MIDIIn_GetDeviceNameA" (lID As Integer, ByRef pszDeviceName As String, lLen As Integer) As Integer
-    Public Declare Function MIDIIn_Open Lib "MIDIIO.dll" Alias "MIDIIn_OpenA" (ByRef pDeviceName As String) As Integer
+    Public Declare Function MIDIIn_GetDeviceName Lib "MIDIIO.dll" Alias "MIDIIn_GetDeviceNameA" (lID As Integer, pszDeviceName As StringBuilder, lLen As Integer) As Integer
+    Public Declare Function MIDIIn_Open Lib "MIDIIO.dll" Alias "MIDIIn_OpenA" (<MarshalAs(UnmanagedType.LPStr)> pDeviceName As String) As Integer
     Public Declare Function MIDIIn_Close Lib "MIDIIO.dll" (pMIDIIn As Integer) As Integer
     Public Declare Function MIDIIn_Reopen Lib "MIDIIO.dll" Alias "MIDIIn_ReopenA" (pMIDIIn As Integer, ByRef pszDeviceName As String) As Integer
     Public Declare Function MIDIIn_Reset Lib "MIDIIO.dll" (pMIDIIn As Integer) As Integer
@@ -190,7 +190,7 @@ Public Class Form1
     ''' part controls must all exist before the timer starts polling.
     ''' </summary>
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
-        Dim PortName As String
+        Dim PortName As StringBuilder
         Dim Portstr As String
         Dim DeviceNum, i, j As Integer
 
@@ -211,7 +211,7 @@ Public Class Form1
 
         ' The name buffer is 32 characters. The return value is the number of characters written,
         ' and only those are copied.
-        PortName = Space(32)
+        PortName = New StringBuilder(32)
         ' midi in
         DeviceNum = MIDIIn_GetDeviceNum()
         For i = 0 To DeviceNum - 1
@@ -2309,7 +2309,7 @@ Cexit:
     ''' count, since the dump arrays are larger than the data received into them.
     ''' </summary>
     Public Function ByteSearch(ByteArray() As Byte, MaxLen As Integer, _
-           Pattern() As Byte, Len As Integer, StartIndex As Integer) As Integer
+           Pattern() As Byte, Len As Integer, Optional StartIndex As Integer = 0) As Integer
         '配列ByteArrayList中にPatternに一致するパターンがあればそのインデックスを返す。
         Dim idx As Integer
         Dim i As Integer

@@ -8,7 +8,7 @@ Partial Class Form2
     Private ArpName(7) As Button
     Private ArpVelocityRate(7) As CustomKnob
     Private ArpGateTimeRate(7) As CustomKnob
-    Private ArpNo(7) As Integer
+    Public ArpNo(7) As Integer
     Private FMEGSelect(3) As RadioButton
     Private FMOpSelect(7) As RadioButton
     Private FMFreqMode(7) As ComboBox
@@ -145,26 +145,26 @@ Partial Class Form2
         If PartNo = -1 Then Exit Sub
 
         mes(8) = &H30 : mes(9) = &H47
-        ArpCno = ByteSearch(DumpC, RecvLenC, mes, 11, 0)
+        ArpCno = f1.ByteSearch(f1.DumpC, RecvLenC, mes, 11, 0)
         If ArpCno < 0 Then Exit Sub
         ArpCno = ArpCno + 11
 
         mes(8) = &H31 : mes(9) = &H60 + PartNo
-        ArpPno = ByteSearch(DumpP(PartNo), RecvLenP, mes, 11, 0)
+        ArpPno = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, mes, 11, 0)
         If ArpPno < 0 Then Exit Sub
         ArpPno = ArpPno + 11
 
         'Master Sw
         Dim swArpMaster As New CheckBox
 
-        swArpMaster.CheckState = DumpC(ArpCno + 3)
+        swArpMaster.CheckState = f1.DumpC(ArpCno + 3)
         ArpPanel1.Controls.Add(swArpMaster, 0, 0)
         AddHandler swArpMaster.CheckedChanged, AddressOf ArpMasterSw_CheckedChanged
 
 
         'Part Sw
         Dim swArpPart As New CheckBox
-        swArpPart.CheckState = DumpP(PartNo)(ArpPno)
+        swArpPart.CheckState = f1.DumpP(PartNo)(ArpPno)
         ArpPanel1.Controls.Add(swArpPart, 1, 0)
         AddHandler swArpPart.CheckedChanged, AddressOf ArpPartSw_CheckedChanged
 
@@ -172,19 +172,19 @@ Partial Class Form2
         Dim coSyncQuantize As New ComboBox
         coSyncQuantize.Items.AddRange(New Object() {"Off", "60", "80", "120", "160", "240", "320", "480"})
         coSyncQuantize.DropDownStyle = ComboBoxStyle.DropDownList
-        coSyncQuantize.SelectedIndex = DumpC(ArpCno + 4)
+        coSyncQuantize.SelectedIndex = f1.DumpC(ArpCno + 4)
         ArpPanel1.Controls.Add(coSyncQuantize, 2, 0)
         AddHandler coSyncQuantize.SelectedIndexChanged, AddressOf ArpSyncQuantize_SelectedIndexchanged
 
         'PlayOnly
         Dim swPlayOnly As New CheckBox
-        swPlayOnly.CheckState = DumpP(PartNo)(ArpPno + 3)
+        swPlayOnly.CheckState = f1.DumpP(PartNo)(ArpPno + 3)
         ArpPanel1.Controls.Add(swPlayOnly, 3, 0)
         AddHandler swPlayOnly.CheckedChanged, AddressOf ArpPlayOnly_CheckedChanged
 
         'Loop
         Dim swLoop As New CheckBox
-        swLoop.CheckState = DumpP(PartNo)(ArpPno + 6)
+        swLoop.CheckState = f1.DumpP(PartNo)(ArpPno + 6)
         ArpPanel1.Controls.Add(swLoop, 4, 0)
         AddHandler swLoop.CheckedChanged, AddressOf ArpLoop_CheckedChanged
 
@@ -192,7 +192,7 @@ Partial Class Form2
         Dim coHold As New ComboBox
         coHold.Items.AddRange(New Object() {"Sync-Off", "Off", "On"})
         coHold.DropDownStyle = ComboBoxStyle.DropDownList
-        coHold.SelectedIndex = DumpP(PartNo)(ArpPno + 7)
+        coHold.SelectedIndex = f1.DumpP(PartNo)(ArpPno + 7)
         ArpPanel2.Controls.Add(coHold, 0, 0)
         AddHandler coHold.SelectedIndexChanged, AddressOf ArpHold_SelectedIndexchanged
 
@@ -200,47 +200,47 @@ Partial Class Form2
         Dim coKeyMode As New ComboBox
         coKeyMode.Items.AddRange(New Object() {"Sort", "Thru", "Direct", "Sort+Drct", "Thru+Drct"})
         coKeyMode.DropDownStyle = ComboBoxStyle.DropDownList
-        coKeyMode.SelectedIndex = DumpP(PartNo)(ArpPno + 13)
+        coKeyMode.SelectedIndex = f1.DumpP(PartNo)(ArpPno + 13)
         ArpPanel2.Controls.Add(coKeyMode, 1, 0)
         AddHandler coKeyMode.SelectedIndexChanged, AddressOf ArpKeyMode_SelectedIndexchanged
 
         'VelocityRateOffset
         Dim kbVelocityRateOffset As New CustomKnob(100, 28, 28, 228, Color.Red, Color.White, Color.ForestGreen, AddressOf minus128, Nothing)
-        kbVelocityRateOffset.Value = DumpC(ArpCno + 9) * 128 + DumpC(ArpCno + 10)
+        kbVelocityRateOffset.Value = f1.DumpC(ArpCno + 9) * 128 + f1.DumpC(ArpCno + 10)
         ArpPanel2.Controls.Add(kbVelocityRateOffset, 2, 0)
         AddHandler kbVelocityRateOffset.ValueChanged, AddressOf ArpVelocityRateOffset_ValueChanged
 
         'GateTimeRateOffset
         Dim kbGateTimeRateOffset As New CustomKnob(100, 28, 28, 228, Color.Red, Color.White, Color.ForestGreen, AddressOf minus128, Nothing)
-        kbGateTimeRateOffset.Value = DumpC(ArpCno + 7) * 128 + DumpC(ArpCno + 8)
+        kbGateTimeRateOffset.Value = f1.DumpC(ArpCno + 7) * 128 + f1.DumpC(ArpCno + 8)
         ArpPanel2.Controls.Add(kbGateTimeRateOffset, 3, 0)
         AddHandler kbGateTimeRateOffset.ValueChanged, AddressOf ArpGateTimeRateOffset_ValueChanged
 
         'Velocity Limit
         Dim rbVelocityLimit As New RangeBar(120, 28, 0, 127, Color.FromArgb(231, 71, 46), Color.White, Color.FromArgb(82, 144, 139), Nothing, Nothing)
-        rbVelocityLimit.Value1 = DumpP(PartNo)(ArpPno + 11)
-        rbVelocityLimit.Value2 = DumpP(PartNo)(ArpPno + 12)
+        rbVelocityLimit.Value1 = f1.DumpP(PartNo)(ArpPno + 11)
+        rbVelocityLimit.Value2 = f1.DumpP(PartNo)(ArpPno + 12)
         ArpPanel3.Controls.Add(rbVelocityLimit, 0, 0)
         AddHandler rbVelocityLimit.Value1Changed, AddressOf ArpVelocityLimit_ValueLowChanged
         AddHandler rbVelocityLimit.Value2Changed, AddressOf ArpVelocityLimit_ValueHighChanged
 
         'Note Limit
         Dim rbNoteLimit As New RangeBar(120, 28, 0, 127, Color.FromArgb(231, 71, 46), Color.White, Color.FromArgb(82, 144, 139), AddressOf k2tone2, Nothing)
-        rbNoteLimit.Value1 = DumpP(PartNo)(ArpPno + 9)
-        rbNoteLimit.Value2 = DumpP(PartNo)(ArpPno + 10)
+        rbNoteLimit.Value1 = f1.DumpP(PartNo)(ArpPno + 9)
+        rbNoteLimit.Value2 = f1.DumpP(PartNo)(ArpPno + 10)
         ArpPanel3.Controls.Add(rbNoteLimit, 1, 0)
         AddHandler rbNoteLimit.Value1Changed, AddressOf ArpNoteLimit_ValueLowChanged
         AddHandler rbNoteLimit.Value2Changed, AddressOf ArpNoteLimit_ValueHighChanged
 
         'OctaveShift
         Dim kbOctaveShift As New CustomKnob(100, 28, 54, 74, Color.Red, Color.White, Color.ForestGreen, AddressOf EGOffset, Nothing)
-        kbOctaveShift.Value = DumpP(PartNo)(ArpPno + 31)
+        kbOctaveShift.Value = f1.DumpP(PartNo)(ArpPno + 31)
         ArpPanel3.Controls.Add(kbOctaveShift, 2, 0)
         AddHandler kbOctaveShift.ValueChanged, AddressOf ArpOctaveShift_ValueChanged
 
         'OctaveRange
         Dim kbOctaveRange As New CustomKnob(100, 28, 61, 67, Color.Red, Color.White, Color.ForestGreen, AddressOf EGOffset, Nothing)
-        kbOctaveRange.Value = DumpP(PartNo)(ArpPno + 30)
+        kbOctaveRange.Value = f1.DumpP(PartNo)(ArpPno + 30)
         ArpPanel3.Controls.Add(kbOctaveRange, 3, 0)
         AddHandler kbOctaveRange.ValueChanged, AddressOf ArpOctaveRange_ValueChanged
 
@@ -252,7 +252,7 @@ Partial Class Form2
             ArpPanel4.Controls.Add(Nlabel, 1, i)
 
             ArpSelect(i) = New RadioButton
-            If DumpC(ArpCno) = i Then
+            If f1.DumpC(ArpCno) = i Then
                 ArpSelect(i).Checked = True
             Else
                 ArpSelect(i).Checked = False
@@ -263,7 +263,7 @@ Partial Class Form2
             ArpN(i) = New Label
             ArpN(i).TextAlign = ContentAlignment.MiddleCenter
             ArpN(i).BorderStyle = BorderStyle.Fixed3D
-            ArpNo(i) = DumpP(PartNo)(ArpPno + 69 + i * 3) * 128 + DumpP(PartNo)(ArpPno + 70 + i * 3)
+            ArpNo(i) = f1.DumpP(PartNo)(ArpPno + 69 + i * 3) * 128 + f1.DumpP(PartNo)(ArpPno + 70 + i * 3)
             If (ArpNo(i) = 0) Then
                 ArpN(i).Text = "Off"
                 ArpPanel4.Controls.Add(ArpN(i), 2, i)
@@ -297,14 +297,14 @@ Partial Class Form2
                 ArpCat(i) = New Label
                 ArpCat(i).TextAlign = ContentAlignment.MiddleCenter
                 ArpCat(i).BorderStyle = BorderStyle.Fixed3D
-                ArpCat(i).Text = ArpList(ArpNo(i) - 1)(0)
+                ArpCat(i).Text = f1.ArpList(ArpNo(i) - 1)(0)
                 ArpPanel4.Controls.Add(ArpCat(i), 3, i)
 
                 'ArpSubCat
                 ArpSubCat(i) = New Label
                 ArpSubCat(i).TextAlign = ContentAlignment.MiddleCenter
                 ArpSubCat(i).BorderStyle = BorderStyle.Fixed3D
-                ArpSubCat(i).Text = ArpList(ArpNo(i) - 1)(1)
+                ArpSubCat(i).Text = f1.ArpList(ArpNo(i) - 1)(1)
                 ArpPanel4.Controls.Add(ArpSubCat(i), 4, i)
 
                 'ArpName
@@ -312,17 +312,17 @@ Partial Class Form2
                 ArpName(i).ForeColor = Color.White
                 ArpName(i).BackColor = Color.FromArgb(82, 144, 139)
                 ArpName(i).Width = 150
-                ArpName(i).Text = ArpList(ArpNo(i) - 1)(3)
+                ArpName(i).Text = f1.ArpList(ArpNo(i) - 1)(3)
                 ArpPanel4.Controls.Add(ArpName(i), 5, i)
                 AddHandler ArpName(i).Click, AddressOf ArpName_Click
             End If
             ArpVelocityRate(i) = New CustomKnob(100, 28, 28, 228, Color.Red, Color.White, Color.ForestGreen, AddressOf minus128, Nothing)
-            ArpVelocityRate(i).Value = DumpP(PartNo)(ArpPno + 36 + 4 * i) * 128 + DumpP(PartNo)(ArpPno + 37 + 4 * i)
+            ArpVelocityRate(i).Value = f1.DumpP(PartNo)(ArpPno + 36 + 4 * i) * 128 + f1.DumpP(PartNo)(ArpPno + 37 + 4 * i)
             ArpPanel4.Controls.Add(ArpVelocityRate(i), 6, i)
             AddHandler ArpVelocityRate(i).ValueChanged, AddressOf ArpVelocityRate_ValueChanged
 
             ArpGateTimeRate(i) = New CustomKnob(100, 28, 28, 228, Color.Red, Color.White, Color.ForestGreen, AddressOf minus128, Nothing)
-            ArpGateTimeRate(i).Value = DumpP(PartNo)(ArpPno + 38 + 4 * i) * 128 + DumpP(PartNo)(ArpPno + 39 + 4 * i)
+            ArpGateTimeRate(i).Value = f1.DumpP(PartNo)(ArpPno + 38 + 4 * i) * 128 + f1.DumpP(PartNo)(ArpPno + 39 + 4 * i)
             ArpPanel4.Controls.Add(ArpGateTimeRate(i), 7, i)
             AddHandler ArpGateTimeRate(i).ValueChanged, AddressOf ArpGateTimeRate_ValueChanged
         Next
@@ -332,56 +332,56 @@ Partial Class Form2
         Dim b(2) As Byte
         b(0) = sender.SelectedIndex
 
-        PutSysParam(&H30, &H47, 4, b, 1)
-        PutSysParamMem(-1, &H30, &H47, 4, b, 1)
+        f1.PutSysParam(&H30, &H47, 4, b, 1)
+        f1.PutSysParamMem(-1, &H30, &H47, 4, b, 1)
     End Sub
 
     Private Sub ArpHold_SelectedIndexchanged(sender As ComboBox, e As System.EventArgs)
         Dim b(2) As Byte
         b(0) = sender.SelectedIndex
 
-        PutSysParam(&H31, &H60 + PartNo, 7, b, 1)
-        PutSysParamMem(PartNo, &H31, &H60 + PartNo, 7, b, 1)
+        f1.PutSysParam(&H31, &H60 + PartNo, 7, b, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 7, b, 1)
     End Sub
 
     Private Sub ArpKeyMode_SelectedIndexchanged(sender As ComboBox, e As System.EventArgs)
         Dim b(2) As Byte
         b(0) = sender.SelectedIndex
 
-        PutSysParam(&H31, &H60 + PartNo, 13, b, 1)
-        PutSysParamMem(PartNo, &H31, &H60 + PartNo, 13, b, 1)
+        f1.PutSysParam(&H31, &H60 + PartNo, 13, b, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 13, b, 1)
     End Sub
 
     Private Sub ArpMasterSw_CheckedChanged(sender As CheckBox, e As System.EventArgs)
         Dim b(2) As Byte
         b(0) = sender.CheckState
 
-        PutSysParam(&H30, &H47, 3, b, 1)
-        PutSysParamMem(-1, &H30, &H47, 3, b, 1)
+        f1.PutSysParam(&H30, &H47, 3, b, 1)
+        f1.PutSysParamMem(-1, &H30, &H47, 3, b, 1)
     End Sub
 
     Private Sub ArpPlayOnly_CheckedChanged(sender As CheckBox, e As System.EventArgs)
         Dim b(2) As Byte
         b(0) = sender.CheckState
 
-        PutSysParam(&H31, &H60 + PartNo, 3, b, 1)
-        PutSysParamMem(PartNo, &H31, &H60 + PartNo, 3, b, 1)
+        f1.PutSysParam(&H31, &H60 + PartNo, 3, b, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 3, b, 1)
     End Sub
 
     Private Sub ArpLoop_CheckedChanged(sender As CheckBox, e As System.EventArgs)
         Dim b(2) As Byte
         b(0) = sender.CheckState
 
-        PutSysParam(&H31, &H60 + PartNo, 6, b, 1)
-        PutSysParamMem(PartNo, &H31, &H60 + PartNo, 6, b, 1)
+        f1.PutSysParam(&H31, &H60 + PartNo, 6, b, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 6, b, 1)
     End Sub
 
     Private Sub ArpPartSw_CheckedChanged(sender As CheckBox, e As System.EventArgs)
         Dim b(2) As Byte
         b(0) = sender.CheckState
 
-        PutSysParam(&H31, &H60 + PartNo, 0, b, 1)
-        PutSysParamMem(PartNo, &H31, &H60 + PartNo, 0, b, 1)
+        f1.PutSysParam(&H31, &H60 + PartNo, 0, b, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 0, b, 1)
     End Sub
 
     Private Sub ArpName_Click(sender As Button, e As System.EventArgs)
@@ -405,24 +405,24 @@ Partial Class Form2
         Dim b(2) As Byte
         b(0) = index
 
-        PutSysParam(&H30, &H47, 0, b, 1)
-        PutSysParamMem(-1, &H30, &H47, 0, b, 1)
+        f1.PutSysParam(&H30, &H47, 0, b, 1)
+        f1.PutSysParamMem(-1, &H30, &H47, 0, b, 1)
     End Sub
 
     Private Sub ArpOctaveShift_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim b(2) As Byte
         b(0) = e.Value
 
-        PutSysParam(&H31, &H60 + PartNo, 31, b, 1)
-        PutSysParamMem(PartNo, &H31, &H60 + PartNo, 31, b, 1)
+        f1.PutSysParam(&H31, &H60 + PartNo, 31, b, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 31, b, 1)
     End Sub
 
     Private Sub ArpOctaveRange_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim b(2) As Byte
         b(0) = e.Value
 
-        PutSysParam(&H31, &H60 + PartNo, 30, b, 1)
-        PutSysParamMem(PartNo, &H31, &H60 + PartNo, 30, b, 1)
+        f1.PutSysParam(&H31, &H60 + PartNo, 30, b, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 30, b, 1)
     End Sub
 
     Private Sub ArpVelocityRateOffset_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
@@ -430,8 +430,8 @@ Partial Class Form2
         b(0) = Int(e.Value / 128)
         b(1) = e.Value Mod 128
 
-        PutSysParam(&H30, &H47, 9, b, 2)
-        PutSysParamMem(-1, &H30, &H47, 9, b, 2)
+        f1.PutSysParam(&H30, &H47, 9, b, 2)
+        f1.PutSysParamMem(-1, &H30, &H47, 9, b, 2)
     End Sub
 
     Private Sub ArpGateTimeRateOffset_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
@@ -439,40 +439,40 @@ Partial Class Form2
         b(0) = Int(e.Value / 128)
         b(1) = e.Value Mod 128
 
-        PutSysParam(&H30, &H47, 7, b, 2)
-        PutSysParamMem(-1, &H30, &H47, 7, b, 2)
+        f1.PutSysParam(&H30, &H47, 7, b, 2)
+        f1.PutSysParamMem(-1, &H30, &H47, 7, b, 2)
     End Sub
 
     Private Sub ArpVelocityLimit_ValueLowChanged(sender As RangeBar, e As RangeBarEventArgs)
         Dim b(2) As Byte
         b(0) = e.Value1
 
-        PutSysParam(&H31, &H60 + PartNo, 11, b, 1)
-        PutSysParamMem(PartNo, &H31, &H60 + PartNo, 11, b, 1)
+        f1.PutSysParam(&H31, &H60 + PartNo, 11, b, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 11, b, 1)
     End Sub
 
     Private Sub ArpVelocityLimit_ValueHighChanged(sender As RangeBar, e As RangeBarEventArgs)
         Dim b(2) As Byte
         b(0) = e.Value2
 
-        PutSysParam(&H31, &H60 + PartNo, 12, b, 1)
-        PutSysParamMem(PartNo, &H31, &H60 + PartNo, 12, b, 1)
+        f1.PutSysParam(&H31, &H60 + PartNo, 12, b, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 12, b, 1)
     End Sub
 
     Private Sub ArpNoteLimit_ValueLowChanged(sender As RangeBar, e As RangeBarEventArgs)
         Dim b(2) As Byte
         b(0) = e.Value1
 
-        PutSysParam(&H31, &H60 + PartNo, 9, b, 1)
-        PutSysParamMem(PartNo, &H31, &H60 + PartNo, 9, b, 1)
+        f1.PutSysParam(&H31, &H60 + PartNo, 9, b, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 9, b, 1)
     End Sub
 
     Private Sub ArpNoteLimit_ValueHighChanged(sender As RangeBar, e As RangeBarEventArgs)
         Dim b(2) As Byte
         b(0) = e.Value2
 
-        PutSysParam(&H31, &H60 + PartNo, 10, b, 1)
-        PutSysParamMem(PartNo, &H31, &H60 + PartNo, 10, b, 1)
+        f1.PutSysParam(&H31, &H60 + PartNo, 10, b, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 10, b, 1)
     End Sub
 
     Private Sub ArpVelocityRate_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
@@ -481,8 +481,8 @@ Partial Class Form2
         b(0) = Int(e.Value / 128)
         b(1) = e.Value Mod 128
 
-        PutSysParam(&H31, &H60 + PartNo, 36 + 4 * index, b, 2)
-        PutSysParamMem(PartNo, &H31, &H60 + PartNo, 36 + 4 * index, b, 2)
+        f1.PutSysParam(&H31, &H60 + PartNo, 36 + 4 * index, b, 2)
+        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 36 + 4 * index, b, 2)
     End Sub
 
 End Class

@@ -600,7 +600,7 @@ Public Class MotionSeq
         kbd.OnDisp(e.Note)
         If Online = 0 Then Exit Sub
         Data(0) = &H90 : Data(1) = CByte(e.Note) : Data(2) = CByte(e.Velocity)
-        For Partno = 0 To 15
+        For Partno As Integer = 0 To 15
             If shouldNoteOnOff(Partno) = True Then
                 Data(0) = CByte(&H90 + Partno)
                 MIDIOut_PutMIDIMessage(f1.pMIDI1Out, Data, 3)
@@ -613,7 +613,7 @@ Public Class MotionSeq
         If Online = 0 Then Exit Sub
         ' A note-on with velocity 0 is taken as a note-off in MIDI.
         Data(0) = &H90 : Data(1) = CByte(e.Note) : Data(2) = 0
-        For Partno = 0 To 15
+        For Partno As Integer = 0 To 15
             If shouldNoteOnOff(Partno) = True Then
                 Data(0) = CByte(&H90 + Partno)
                 MIDIOut_PutMIDIMessage(f1.pMIDI1Out, Data, 3)

@@ -103,7 +103,7 @@ Public Class CustomKnob
     ''' The knob is drawn in a Height by Height square at the left, and the label sits to its right.
     ''' If v2tfunc is Nothing, the plain number is shown.
     ''' </summary>
-    Public Sub New(ByVal width As Integer, ByVal height As Integer, ByVal min As Integer, ByVal max As Integer, ByVal fc As Color, ByVal bc As Color, cc As Color, v2tfunc As v2tDelegate, arg As String())
+    Public Sub New(ByVal width As Integer, ByVal height As Integer, ByVal min As Integer, ByVal max As Integer, ByVal fc As Color, ByVal bc As Color, cc As Color, Optional v2tfunc As v2tDelegate = Nothing, Optional arg As String() = Nothing)
 
         Me._arg = arg
         If v2tfunc Is Nothing Then
