@@ -5,7 +5,7 @@
  *
  * Settings (environment):
  *   MIDIIO_PORTS   port names offered as input and output ports, separated by ';'
- *   MIDIIO_MEMORY  folder with Dump_C.bin and Dump_<part>.bin, loaded when a port opens
+ *   MIDIIO_MEMORY  folder with Dump_C.bin and Dump_<part>.bin, loaded anew when a port opens
  *   MIDIIO_LOG     optional: each message the program sends is appended as a line of hex bytes
  *   MIDIIO_INPUT   optional: lines of hex bytes handed to the program as incoming messages
  */
@@ -25,7 +25,7 @@ typedef struct { unsigned char ah, am; unsigned char data[128]; } SysBlock;
 static pthread_mutex_t lock = PTHREAD_MUTEX_INITIALIZER;
 static Dump dumps[17];                 /* parts 0..15, then the common dump */
 static SysBlock sysarea[64];
-static int nsys, loaded;
+static int nsys;
 static Msg queue[2048];
 static int qhead, qtail;
 static long input_pos;
@@ -82,11 +82,18 @@ static void load_dump(Dump *d, const char *path)
     fclose(f);
 }
 
+/* Each opening starts from the files again, with nothing queued. */
 static void load_memory(void)
 {
     const char *dir = getenv("MIDIIO_MEMORY");
     char path[4096];
-    loaded = 1;
+    for (int w = 0; w < 17; w++) {
+        for (int i = 0; i < dumps[w].count; i++) free(dumps[w].blocks[i]);
+        dumps[w].count = 0;
+    }
+    nsys = 0;
+    qhead = qtail = 0;
+    input_pos = 0;
     if (!dir) return;
     snprintf(path, sizeof path, "%s/Dump_C.bin", dir);
     load_dump(&dumps[COMMON], path);
@@ -151,6 +158,7 @@ static unsigned char *sys_block(int ah, int am)
     if (nsys == 64) return sysarea[63].data;
     sysarea[nsys].ah = (unsigned char)ah;
     sysarea[nsys].am = (unsigned char)am;
+    memset(sysarea[nsys].data, 0, sizeof sysarea[nsys].data);
     return sysarea[nsys++].data;
 }
 
@@ -277,7 +285,7 @@ static int open_port(const char *name)
     for (int i = 0; i < port_count(); i++)
         if (name && strcmp(port_name(i, buf, sizeof buf), name) == 0) {
             pthread_mutex_lock(&lock);
-            if (!loaded) load_memory();
+            load_memory();
             pthread_mutex_unlock(&lock);
             return i + 1;
         }
