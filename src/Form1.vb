@@ -795,9 +795,10 @@ Public Class Form1
                     Exit While
                 End If
 
-                ' A zero value marks the part as empty. Its length becomes 0 and no dump or file
-                ' is written for it.
+                ' A zero value marks the part as empty. Its length becomes 0 and its file is
+                ' emptied, so BtnReadDump_Click finds every part's file.
                 RecvLenP(i) = 0
+                File.WriteAllBytes(GetSettingPath() + "Dump_" + i.ToString + ".bin", New Byte() {})
                 GoTo CONT
             End While
 

@@ -14,6 +14,7 @@ Public Module Harness
     Public Messages As New List(Of String)
     Private Pending As New List(Of KeyValuePair(Of Type, Action(Of Form)))
     Private WithEvents Watch As Timer
+    Private WatchThread As Threading.Thread
 
     Sub New()
         Directory.SetCurrentDirectory(Base)
@@ -28,6 +29,7 @@ Public Module Harness
         File.WriteAllText(LogFile, "")
         File.WriteAllText(InputFile, "")
         Dim f1 As New Form1
+        StartWatch()
         f1.Show()
         Application.DoEvents()
         f1.PortSelect.Text = port
@@ -48,10 +50,16 @@ Public Module Harness
     ''' <summary>Queues an action for the next modal window of type T; the window is closed after it.</summary>
     Public Sub OnDialog(Of T As Form)(act As Action(Of T))
         Pending.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) act(CType(f, T))))
-        If Watch Is Nothing Then
-            Watch = New Timer With {.Interval = 100}
-            Watch.Start()
-        End If
+        StartWatch()
+    End Sub
+
+    ''' <summary>The watch runs on the thread of the test, where the program's windows live.</summary>
+    Public Sub StartWatch()
+        If WatchThread Is Threading.Thread.CurrentThread Then Exit Sub
+        If Watch IsNot Nothing Then Watch.Dispose()
+        WatchThread = Threading.Thread.CurrentThread
+        Watch = New Timer With {.Interval = 100}
+        Watch.Start()
     End Sub
 
     Private Sub Watch_Tick(sender As Object, e As EventArgs) Handles Watch.Tick
