@@ -439,7 +439,7 @@ Public Class Form1
     ''' </summary>
     Private Sub PerformanceName_KeyUp(sender As TextBox, e As KeyEventArgs)
         If e.KeyCode = Keys.Enter Then
-            SendKeys.Send("{TAB}")
+            SelectNextControl(sender, True, True, True, True)
         End If
     End Sub
 

@@ -44,6 +44,6 @@ Public Class BuildTests
         Assert.True(changed)
         Assert.Equal(9, f1.DumpP(1)(Block(f1, 1, &H48, 1) + 79))
         Assert.Contains(Hex(&HF0, &H43, &H10, &H7F, &H1C, 2, &H48, 1, &H4F, 9, &HF7), Sent())
-        f1.Close()
+        Release(f1)
     End Sub
 End Class

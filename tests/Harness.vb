@@ -26,6 +26,10 @@ Public Module Harness
 
     ''' <summary>A main window, shown and connected to the named port, with the log emptied.</summary>
     Public Function Connect(Optional port As String = "MONTAGE-1") As Form1
+        ' A window left open by a failed test would still poll the stand-in.
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            Release(f)
+        Next
         File.WriteAllText(LogFile, "")
         File.WriteAllText(InputFile, "")
         Dim f1 As New Form1
@@ -37,6 +41,15 @@ Public Module Harness
         Application.DoEvents()
         Return f1
     End Function
+
+    ''' <summary>
+    ''' Closes a window without its FormClosed handler: Form1's calls Application.Exit, whose quit
+    ''' message would end the next test's modal windows.
+    ''' </summary>
+    Public Sub Release(f As Form)
+        If TypeOf f Is Form1 Then CType(f, Form1).Online = 0
+        f.Dispose()
+    End Sub
 
     ''' <summary>The messages the stand-in received since the log was last emptied.</summary>
     Public Function Sent() As String()
@@ -85,6 +98,16 @@ Public Module Harness
         Next
     End Sub
 
+    ''' <summary>Lets the program's timers run until the condition holds, at most three seconds.</summary>
+    Public Function WaitFor(condition As Func(Of Boolean)) As Boolean
+        Dim limit = Date.Now.AddSeconds(3)
+        Do Until condition() OrElse Date.Now > limit
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+        Return condition()
+    End Function
+
     ''' <summary>Calls a method of the program that is not reachable from outside its class.</summary>
     Public Function Invoke(target As Object, name As String, ParamArray args As Object()) As Object
         Dim m = target.GetType().GetMethods(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).First(Function(x) x.Name = name AndAlso x.GetParameters().Length = args.Length)
@@ -111,4 +134,12 @@ Public Module Harness
     Public Function Hex(ParamArray bytes As Integer()) As String
         Return String.Join(" ", bytes.Select(Function(b) b.ToString("X2")))
     End Function
+End Module
+
+Public Module Knobs
+    ''' <summary>Turns a knob to a value and lets go of it, as the mouse does.</summary>
+    Public Sub Turn(knob As CustomKnob, value As Integer)
+        knob.Value = value
+        Invoke(knob, "Me_MouseUp", knob, EventArgs.Empty)
+    End Sub
 End Module

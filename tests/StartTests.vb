@@ -16,7 +16,7 @@ Public Class StartTests
         Assert.Same(f1.PerformanceTBL, Cell(f1, "pload", 15).Parent)
         Dim kbd = Assert.IsType(Of Keyboard)(f1.KeyboardPanel.Controls(0))
         Assert.NotNull(kbd.keyPict(60).Image)
-        f1.Close()
+        Release(f1)
     End Sub
 
     <Fact>
@@ -31,7 +31,7 @@ Public Class StartTests
         Assert.Equal({"AWM", "FM", "Drum"}, {0, 1, 2}.Select(Function(i) f1.ptype(i).Text))
         Assert.Equal(0, f1.RecvLenP(3))
         Assert.False(f1.LocalControlSw.Checked)
-        f1.Close()
+        Release(f1)
     End Sub
 
     <Fact>
@@ -41,7 +41,7 @@ Public Class StartTests
         Assert.Equal(2, f1.Online)
         Assert.Single(Messages)
         Assert.DoesNotContain(Sent(), Function(l) l.StartsWith("F0"))
-        f1.Close()
+        Release(f1)
     End Sub
 
     <Fact>
@@ -52,18 +52,18 @@ Public Class StartTests
         f1.GetCurrent.PerformClick()
         Assert.Equal(AscW("S"c), f1.DumpP(0)(p))
         Assert.Equal("Sample AWM Part", f1.pname(0).Text.Trim())
-        f1.Close()
+        Release(f1)
     End Sub
 
     <Fact>
     Public Sub ReadDumpShowsTheFilesOfTheLastReadAlsoOffline()
-        Connect().Close()
+        Release(Connect())
         Dim f1 As New Form1
         f1.Show()
         Invoke(f1, "BtnReadDump_Click", f1, EventArgs.Empty)
         Assert.Equal(0, f1.Online)
         Assert.Equal("Sample FM Part", f1.pname(1).Text.Trim())
         Assert.Equal("", f1.pname(3).Text)
-        f1.Close()
+        Release(f1)
     End Sub
 End Class
