@@ -12,6 +12,8 @@ Public Module Harness
     Public ReadOnly LogFile As String = Path.Combine(Base, "midi.log")
     Public ReadOnly InputFile As String = Path.Combine(Base, "midi.in")
     Public Messages As New List(Of String)
+    ''' <summary>What went wrong inside a dialog's action; Release throws it.</summary>
+    Public Failures As New List(Of Exception)
     Private Pending As New List(Of KeyValuePair(Of Type, Action(Of Form)))
     Private WithEvents Watch As Timer
     Private WatchThread As Threading.Thread
@@ -49,6 +51,11 @@ Public Module Harness
     Public Sub Release(f As Form)
         If TypeOf f Is Form1 Then CType(f, Form1).Online = 0
         f.Dispose()
+        If Failures.Count > 0 Then
+            Dim ex = Failures(0)
+            Failures.Clear()
+            Throw New Exception("A dialog's action failed", ex)
+        End If
     End Sub
 
     ''' <summary>The messages the stand-in received since the log was last emptied.</summary>
@@ -91,6 +98,8 @@ Public Module Harness
             f.BeginInvoke(Sub()
                               Try
                                   act(f)
+                              Catch ex As Exception
+                                  Failures.Add(ex)
                               Finally
                                   If Not f.IsDisposed AndAlso f.Visible Then f.Close()
                               End Try
