@@ -330,8 +330,8 @@ Partial Public Class Form2
         Next
         Dim sd(2) As Byte
         sd(0) = CByte(e.Value)
-        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 56, sd, 1)
-        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 56, sd, 1)
+        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 57, sd, 1)
+        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 57, sd, 1)
     End Sub
 
     '--------------------------------------------------------------------AWMedit-----------------------------------------------------------------

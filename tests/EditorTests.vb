@@ -1,0 +1,163 @@
+''' <summary>
+''' Each page of the part editor (Form2), opened from the main window: a change sends its write and
+''' is mirrored into Form1's cached dump, and after the instrument is read anew the page shows it.
+''' </summary>
+Public Class EditorTests
+    Private Shared Function At(panel As TableLayoutPanel, col As Integer, row As Integer) As Control
+        Return panel.GetControlFromPosition(col, row)
+    End Function
+
+    Private Shared Function Item(f2 As Form2, name As String, index As Integer) As Control
+        Return CType(Field(f2, name), Control())(index)
+    End Function
+
+    Private Shared Function ValueOf(c As Control) As Integer
+        If TypeOf c Is CustomKnob Then Return CType(c, CustomKnob).Value
+        If TypeOf c Is ComboBox Then Return CType(c, ComboBox).SelectedIndex
+        If TypeOf c Is CheckBox Then Return CType(c, CheckBox).CheckState
+        Return CInt(CType(c, NumericUpDown).Value)
+    End Function
+
+    Private Shared Sub SetValue(c As Control, v As Integer)
+        If TypeOf c Is CustomKnob Then
+            Turn(CType(c, CustomKnob), v)
+        ElseIf TypeOf c Is ComboBox Then
+            CType(c, ComboBox).SelectedIndex = v
+        ElseIf TypeOf c Is CheckBox Then
+            CType(c, CheckBox).Checked = v <> 0
+        Else
+            CType(c, NumericUpDown).Value = v
+        End If
+    End Sub
+
+    ''' <summary>Opens the editor on a part (-1: Common) at a page and runs the action in it.</summary>
+    Public Shared Sub Edit(f1 As Form1, part As Integer, page As Integer, act As Action(Of Form2))
+        OnDialog(Of Form2)(Sub(f2)
+                               f2.SelectedTab.SelectedIndex = page
+                               act(f2)
+                           End Sub)
+        If part < 0 Then
+            f1.CommonEdit.PerformClick()
+        Else
+            CType(Field(f1, "pedit"), Button())(part).PerformClick()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Sets the control found on the page, then checks the message sent, the bytes at the offset of
+    ''' block ah am in the part's cached dump, and the control after a fresh read.
+    ''' </summary>
+    Private Shared Sub Check(f1 As Form1, part As Integer, page As Integer, find As Func(Of Form2, Control), value As Integer,
+                             message As String, ah As Byte, am As Byte, offset As Integer, ParamArray bytes As Integer())
+        ClearLog()
+        Edit(f1, part, page, Sub(f2) SetValue(find(f2), value))
+        Assert.Contains(message, Sent())
+        Dim p = Block(f1, part, ah, am) + offset
+        Assert.Equal(bytes, Enumerable.Range(p, bytes.Length).Select(Function(i) CInt(If(part < 0, f1.DumpC, f1.DumpP(part))(i))))
+        f1.GetCurrent.PerformClick()
+        Dim shown As Integer = -1
+        Edit(f1, part, page, Sub(f2) shown = ValueOf(find(f2)))
+        Assert.Equal(value, shown)
+    End Sub
+
+    <Fact>
+    Public Sub GeneralPage()
+        Dim f1 = Connect()
+        Check(f1, -1, 0, Function(f2) At(f2.VolumePanPanel, 0, 0), 90, "F0 43 10 7F 1C 02 30 4E 01 5A F7", &H30, &H4E, 1, 90)
+        Check(f1, 0, 0, Function(f2) At(f2.VolumePanPanel, 0, 0), 91, "F0 43 10 7F 1C 02 31 00 24 5B F7", &H31, 0, 36, 91)
+        Release(f1)
+    End Sub
+
+    <Fact>
+    Public Sub ControlAssignPage()
+        Dim f1 = Connect()
+        Check(f1, -1, 1, Function(f2) Item(f2, "Polarity", 0), 1, "F0 43 10 7F 1C 02 30 51 07 01 F7", &H30, &H51, 7, 1)
+        Check(f1, 1, 1, Function(f2) Item(f2, "Polarity", 14), 1, "F0 43 10 7F 1C 02 38 11 10 01 F7", &H38, &H11, 16, 1)
+        Release(f1)
+    End Sub
+
+    <Fact>
+    Public Sub InsEffectPage()
+        Dim f1 = Connect()
+        Check(f1, -1, 2, Function(f2) f2.IsInsBOn, 1, "F0 43 10 7F 1C 02 30 4E 06 02 F7", &H30, &H4E, 6, 2)
+        Check(f1, 0, 2, Function(f2) Item(f2, "ANumUpDown", 0), 100, "F0 43 10 7F 1C 02 31 20 03 00 64 F7", &H31, &H20, 3, 0, 100)
+        Check(f1, 2, 2, Function(f2) f2.InsConnect, 2, "F0 43 10 7F 1C 02 31 02 3B 02 F7", &H31, 2, 59, 2)
+        Release(f1)
+    End Sub
+
+    <Fact>
+    Public Sub RevVarPage()
+        Dim f1 = Connect()
+        Check(f1, -1, 3, Function(f2) Item(f2, "RevNumUpDown", 1), 80, "F0 43 10 7F 1C 02 30 41 05 00 50 F7", &H30, &H41, 5, 0, 80)
+        Check(f1, -1, 3, Function(f2) f2.IsVarOn, 0, "F0 43 10 7F 1C 02 30 42 47 00 F7", &H30, &H42, 71, 0)
+        Release(f1)
+    End Sub
+
+    <Fact>
+    Public Sub MasterEffectPage()
+        Dim f1 = Connect()
+        Check(f1, -1, 4, Function(f2) Item(f2, "MfxNumUpDown", 0), 64, "F0 43 10 7F 1C 02 30 46 03 00 40 F7", &H30, &H46, 3, 0, 64)
+        Check(f1, -1, 4, Function(f2) At(f2.MEQPanel, 0, 0), 70, "F0 43 10 7F 1C 02 30 45 00 46 F7", &H30, &H45, 0, 70)
+        Release(f1)
+    End Sub
+
+    <Fact>
+    Public Sub PartLFOPage()
+        Dim f1 = Connect()
+        Check(f1, 0, 5, Function(f2) At(f2.PartLFOPanel1, 3, 0), 30, "F0 43 10 7F 1C 02 31 40 02 1E F7", &H31, &H40, 2, 30)
+        Check(f1, 1, 5, Function(f2) f2.IsExLFO2On, 1, "F0 43 10 7F 1C 02 48 01 52 01 F7", &H48, 1, 82, 1)
+        Release(f1)
+    End Sub
+
+    <Fact>
+    Public Sub AWMEditPage()
+        Dim f1 = Connect()
+        Check(f1, 0, 6, Function(f2) Item(f2, "ElLevel", 1), 80, "F0 43 10 7F 1C 02 41 10 28 50 F7", &H41, &H10, 40, 80)
+        Dim freq = f1.DumpP(0).Skip(Block(f1, 0, &H42, 0) + 55).Take(2).ToArray()
+        Check(f1, 0, 6, Function(f2) At(f2.AWMEditPanel6, 2, 1), 70, "F0 43 10 7F 1C 02 42 00 39 46 F7", &H42, 0, 55, freq(0), freq(1), 70)
+        Release(f1)
+    End Sub
+
+    <Fact>
+    Public Sub DrumEditPageEditsTheKeyPlayedOnTheKeyboard()
+        Dim f1 = Connect()
+        Check(f1, 2, 7, Function(f2)
+                            Invoke(f2, "kbd_keyOn", Nothing, New keyOnOffEventargs(36, 100))
+                            Return At(f2.DrumKeyLPPanel, 0, 0)
+                        End Function, 77, "F0 43 10 7F 1C 02 52 0C 10 4D F7", &H52, &HC, 16, 77)
+        Release(f1)
+    End Sub
+
+    <Fact>
+    Public Sub FMEditPage()
+        Dim f1 = Connect()
+        Check(f1, 1, 8, Function(f2) Item(f2, "FMOpLevel", 2), 60, "F0 43 10 7F 1C 02 49 21 1A 3C F7", &H49, &H21, 26, 60)
+        Check(f1, 1, 8, Function(f2) CType(Field(f2, "Feedback"), Control), 5, "F0 43 10 7F 1C 02 48 01 50 05 F7", &H48, 1, 80, 5)
+        Release(f1)
+    End Sub
+
+    <Fact>
+    Public Sub ArpeggioPage()
+        Dim f1 = Connect()
+        Check(f1, 1, 9, Function(f2) At(f2.ArpPanel3, 3, 0), 65, "F0 43 10 7F 1C 02 31 61 1E 41 F7", &H31, &H61, 30, 65)
+        Release(f1)
+    End Sub
+
+    <Fact>
+    Public Sub PartSelectorSwitchesThePartAndTheKeyboardChannel()
+        Dim f1 = Connect()
+        Dim name As String = Nothing, volume As Integer
+        ClearLog()
+        Edit(f1, -1, 0, Sub(f2)
+                            Invoke(f2, "kbd_keyOn", Nothing, New keyOnOffEventargs(60, 100))
+                            f2.CBPartNo.SelectedItem = "2"
+                            name = f2.TBPartName.Text
+                            volume = ValueOf(At(f2.VolumePanPanel, 0, 0))
+                            Invoke(f2, "kbd_keyOn", Nothing, New keyOnOffEventargs(62, 100))
+                        End Sub)
+        Assert.Equal("Sample FM Part", name.Trim())
+        Assert.Equal(100, volume)
+        Assert.Equal(Enumerable.Range(0, 8).Select(Function(c) Hex(&H90 + c, 60, 100)).Concat({"91 3E 64"}), Sent())
+        Release(f1)
+    End Sub
+End Class
