@@ -26,8 +26,8 @@ Public Class ArpSearch
     Private Sub ArpSearch_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim o As Form = Me.Owner
         ' Must be shown with a Form2 as Owner, and that form must itself have an owner, or these
-        ' casts and lookups fail. If the grand-owner is named "SuperKnob", Form1 is one level
-        ' further up; otherwise the grand-owner is Form1.
+        ' casts and lookups fail. If the grand-owner is named "SuperKnob" or "MotionSeq", Form1 is
+        ' one level further up; otherwise the grand-owner is Form1.
         Dim o2 As Form = Me.Owner.Owner
         f2 = o
         PartType = f2.PartType
@@ -35,13 +35,13 @@ Public Class ArpSearch
         ' ArpNumber 0 means no pattern is set. Otherwise it is 1-based, hence the ArpNumber - 1
         ' indexing below.
         ArpNumber = f2.ArpNo(SelNumber)
-        If o2.Name = "SuperKnob" Then
+        If o2.Name = "SuperKnob" Or o2.Name = "MotionSeq" Then
             f1 = o2.Owner
         Else
             f1 = o2
         End If
         ProductId = f1.ProductId
-        PartNo = f1.PartNo
+        PartNo = f2.PartNo
         PartN.Text = (PartNo + 1).ToString
         ' Only the part's own channel is flagged, so the keyboard sounds just this part. If PartNo
         ' is outside 0 to 15, no channel is flagged and nothing is sent.

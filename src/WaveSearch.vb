@@ -25,7 +25,7 @@ Public Class WaveSearch
     Private Sub WaveSearch_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' This form must be owned by a Form2. That Form2's owner is either Form1 or a form named
-        ' "SuperKnob" owned by Form1; any other chain makes the cast fail.
+        ' "SuperKnob" or "MotionSeq" owned by Form1; any other chain makes the cast fail.
         f2 = CType(Me.Owner, Form2)
         PartType = f2.PartType
 
@@ -39,14 +39,14 @@ Public Class WaveSearch
 
         Dim objOwner As Form = Me.Owner.Owner
 
-        If objOwner.Name = "SuperKnob" Then
+        If objOwner.Name = "SuperKnob" Or objOwner.Name = "MotionSeq" Then
             f1 = CType(objOwner.Owner, Form1)
         Else
             f1 = CType(objOwner, Form1)
         End If
 
         ProductId = f1.ProductId
-        PartNo = f1.PartNo
+        PartNo = f2.PartNo
         ' PartNo is 0-based; the display is 1-based.
         Me.PartN.Text = (Me.PartNo + 1).ToString
 

@@ -28,6 +28,7 @@ Public Module Harness
 
     ''' <summary>A main window, shown and connected to the named port, with the log emptied.</summary>
     Public Function Connect(Optional port As String = "MONTAGE-1") As Form1
+        Failures.Clear()
         ' A window left open by a failed test would still poll the stand-in.
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
             Release(f)
@@ -51,15 +52,19 @@ Public Module Harness
     Public Sub Release(f As Form)
         If TypeOf f Is Form1 Then CType(f, Form1).Online = 0
         f.Dispose()
-        If Failures.Count > 0 Then
-            Dim ex = Failures(0)
-            Failures.Clear()
-            Throw New Exception("A dialog's action failed", ex)
-        End If
+        ThrowFailures()
+    End Sub
+
+    Private Sub ThrowFailures()
+        If Failures.Count = 0 Then Exit Sub
+        Dim ex = Failures(0)
+        Failures.Clear()
+        Throw New Exception("A dialog's action failed", ex)
     End Sub
 
     ''' <summary>The messages the stand-in received since the log was last emptied.</summary>
     Public Function Sent() As String()
+        ThrowFailures()
         Return File.ReadAllLines(LogFile)
     End Function
 
@@ -124,7 +129,9 @@ Public Module Harness
     End Function
 
     Public Function Field(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(target)
+        ' A WithEvents field is a property whose value is kept in a field named with an underscore.
+        Dim flags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+        Return If(target.GetType().GetField(name, flags), target.GetType().GetField("_" & name, flags)).GetValue(target)
     End Function
 
     ''' <summary>The data offset of block ah am 00 in a cached dump, or -1.</summary>
