@@ -77,7 +77,10 @@ static void part_common(int pp, const char *title, int category, int subcategory
     d[0] = 1; d[10] = 127; d[12] = 127; d[70] = 1;  /* arp on, limits, slot 1 = arp 1 */
     block(0x31, 0x60 + pp, d, 92);
     memset(d, 0, sizeof d);
+    d[0] = 8; d[2] = 49; d[8] = 64;      /* part assign knob 1 -> a part destination */
+    d[9] = 19; d[11] = 50; d[17] = 64;   /* motion sequence lane 2 -> a part destination */
     block(0x38, pp, d, 117);
+    memset(d, 0, sizeof d);
     block(0x38, 0x10 + pp, d, 27);
 }
 
@@ -106,13 +109,19 @@ int main(int argc, char **argv)
     block(0x30, 0x48, d, 2);
     block(0x30, 0x49, d, 49);
     block(0x30, 0x4A, d, 1);
-    d[0] = 64;
+    d[0] = 64;                       /* super knob value; each assign knob 0 to 127 */
+    for (int i = 0; i < 8; i++) d[2 + 2 * i] = 127;
     block(0x30, 0x4B, d, 27);
     memset(d, 0, sizeof d);
     d[1] = 100; d[2] = 64; d[7] = 127;
     block(0x30, 0x4E, d, 24);
     memset(d, 0, sizeof d);
+    /* control sets: source, destination (2 bytes), ..., ratio 64 (x1) at +8 */
+    d[0] = 8; d[2] = 124; d[8] = 64;     /* assign knob 1 -> part 1 assign knob 1 */
+    d[9] = 9; d[11] = 54; d[17] = 64;    /* assign knob 2 -> a common destination */
+    d[18] = 18; d[20] = 50; d[26] = 64;  /* motion sequence lane 1 -> a common destination */
     block(0x30, 0x51, d, 117);
+    memset(d, 0, sizeof d);
     block(0x30, 0x52, d, 27);
     frame(0x0F, 0x53, 0);
     fclose(out);
