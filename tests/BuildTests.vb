@@ -40,7 +40,7 @@ Public Class BuildTests
                                                             End Sub)
                                Invoke(f2, "AlgorithmPicture_Click", f2, EventArgs.Empty)
                            End Sub)
-        CType(Field(f1, "pedit"), Button())(1).PerformClick()
+        Item(Of Button)(f1, "pedit", 1).PerformClick()
         Assert.True(changed)
         Assert.Equal(9, f1.DumpP(1)(Block(f1, 1, &H48, 1) + 79))
         Assert.Contains(Hex(&HF0, &H43, &H10, &H7F, &H1C, 2, &H48, 1, &H4F, 9, &HF7), Sent())

@@ -7,10 +7,6 @@ Public Class EditorTests
         Return panel.GetControlFromPosition(col, row)
     End Function
 
-    Private Shared Function Item(f2 As Form2, name As String, index As Integer) As Control
-        Return CType(Field(f2, name), Control())(index)
-    End Function
-
     Private Shared Function ValueOf(c As Control) As Integer
         If TypeOf c Is CustomKnob Then Return CType(c, CustomKnob).Value
         If TypeOf c Is ComboBox Then Return CType(c, ComboBox).SelectedIndex
@@ -39,7 +35,7 @@ Public Class EditorTests
         If part < 0 Then
             f1.CommonEdit.PerformClick()
         Else
-            CType(Field(f1, "pedit"), Button())(part).PerformClick()
+            Item(Of Button)(f1, "pedit", part).PerformClick()
         End If
     End Sub
 
@@ -71,8 +67,8 @@ Public Class EditorTests
     <Fact>
     Public Sub ControlAssignPage()
         Dim f1 = Connect()
-        Check(f1, -1, 1, Function(f2) Item(f2, "Polarity", 0), 1, "F0 43 10 7F 1C 02 30 51 07 01 F7", &H30, &H51, 7, 1)
-        Check(f1, 1, 1, Function(f2) Item(f2, "Polarity", 14), 1, "F0 43 10 7F 1C 02 38 11 10 01 F7", &H38, &H11, 16, 1)
+        Check(f1, -1, 1, Function(f2) Item(Of Control)(f2, "Polarity", 0), 1, "F0 43 10 7F 1C 02 30 51 07 01 F7", &H30, &H51, 7, 1)
+        Check(f1, 1, 1, Function(f2) Item(Of Control)(f2, "Polarity", 14), 1, "F0 43 10 7F 1C 02 38 11 10 01 F7", &H38, &H11, 16, 1)
         Release(f1)
     End Sub
 
@@ -80,7 +76,7 @@ Public Class EditorTests
     Public Sub InsEffectPage()
         Dim f1 = Connect()
         Check(f1, -1, 2, Function(f2) f2.IsInsBOn, 1, "F0 43 10 7F 1C 02 30 4E 06 02 F7", &H30, &H4E, 6, 2)
-        Check(f1, 0, 2, Function(f2) Item(f2, "ANumUpDown", 0), 100, "F0 43 10 7F 1C 02 31 20 03 00 64 F7", &H31, &H20, 3, 0, 100)
+        Check(f1, 0, 2, Function(f2) Item(Of Control)(f2, "ANumUpDown", 0), 100, "F0 43 10 7F 1C 02 31 20 03 00 64 F7", &H31, &H20, 3, 0, 100)
         Check(f1, 2, 2, Function(f2) f2.InsConnect, 2, "F0 43 10 7F 1C 02 31 02 3B 02 F7", &H31, 2, 59, 2)
         Release(f1)
     End Sub
@@ -88,7 +84,7 @@ Public Class EditorTests
     <Fact>
     Public Sub RevVarPage()
         Dim f1 = Connect()
-        Check(f1, -1, 3, Function(f2) Item(f2, "RevNumUpDown", 1), 80, "F0 43 10 7F 1C 02 30 41 05 00 50 F7", &H30, &H41, 5, 0, 80)
+        Check(f1, -1, 3, Function(f2) Item(Of Control)(f2, "RevNumUpDown", 1), 80, "F0 43 10 7F 1C 02 30 41 05 00 50 F7", &H30, &H41, 5, 0, 80)
         Check(f1, -1, 3, Function(f2) f2.IsVarOn, 0, "F0 43 10 7F 1C 02 30 42 47 00 F7", &H30, &H42, 71, 0)
         Release(f1)
     End Sub
@@ -96,7 +92,7 @@ Public Class EditorTests
     <Fact>
     Public Sub MasterEffectPage()
         Dim f1 = Connect()
-        Check(f1, -1, 4, Function(f2) Item(f2, "MfxNumUpDown", 0), 64, "F0 43 10 7F 1C 02 30 46 03 00 40 F7", &H30, &H46, 3, 0, 64)
+        Check(f1, -1, 4, Function(f2) Item(Of Control)(f2, "MfxNumUpDown", 0), 64, "F0 43 10 7F 1C 02 30 46 03 00 40 F7", &H30, &H46, 3, 0, 64)
         Check(f1, -1, 4, Function(f2) At(f2.MEQPanel, 0, 0), 70, "F0 43 10 7F 1C 02 30 45 00 46 F7", &H30, &H45, 0, 70)
         Release(f1)
     End Sub
@@ -112,7 +108,7 @@ Public Class EditorTests
     <Fact>
     Public Sub AWMEditPage()
         Dim f1 = Connect()
-        Check(f1, 0, 6, Function(f2) Item(f2, "ElLevel", 1), 80, "F0 43 10 7F 1C 02 41 10 28 50 F7", &H41, &H10, 40, 80)
+        Check(f1, 0, 6, Function(f2) Item(Of Control)(f2, "ElLevel", 1), 80, "F0 43 10 7F 1C 02 41 10 28 50 F7", &H41, &H10, 40, 80)
         Dim freq = f1.DumpP(0).Skip(Block(f1, 0, &H42, 0) + 55).Take(2).ToArray()
         Check(f1, 0, 6, Function(f2) At(f2.AWMEditPanel6, 2, 1), 70, "F0 43 10 7F 1C 02 42 00 39 46 F7", &H42, 0, 55, freq(0), freq(1), 70)
         Release(f1)
@@ -131,7 +127,7 @@ Public Class EditorTests
     <Fact>
     Public Sub FMEditPage()
         Dim f1 = Connect()
-        Check(f1, 1, 8, Function(f2) Item(f2, "FMOpLevel", 2), 60, "F0 43 10 7F 1C 02 49 21 1A 3C F7", &H49, &H21, 26, 60)
+        Check(f1, 1, 8, Function(f2) Item(Of Control)(f2, "FMOpLevel", 2), 60, "F0 43 10 7F 1C 02 49 21 1A 3C F7", &H49, &H21, 26, 60)
         Check(f1, 1, 8, Function(f2) CType(Field(f2, "Feedback"), Control), 5, "F0 43 10 7F 1C 02 48 01 50 05 F7", &H48, 1, 80, 5)
         Release(f1)
     End Sub

@@ -134,6 +134,11 @@ Public Module Harness
         Return If(target.GetType().GetField(name, flags), target.GetType().GetField("_" & name, flags)).GetValue(target)
     End Function
 
+    ''' <summary>An element of a control array that the program keeps in a field.</summary>
+    Public Function Item(Of T As Control)(target As Object, name As String, index As Integer) As T
+        Return CType(CType(Field(target, name), Array).GetValue(index), T)
+    End Function
+
     ''' <summary>The data offset of block ah am 00 in a cached dump, or -1.</summary>
     Public Function Block(f1 As Form1, part As Integer, ah As Byte, am As Byte) As Integer
         Dim pattern() As Byte = {&HF0, &H43, 0, &H7F, &H1C, &HFF, &HFF, f1.ProductId, ah, am, 0}

@@ -1,8 +1,4 @@
 Public Class MainWindowTests
-    Private Shared Function Cell(Of T As Control)(f1 As Form1, name As String, part As Integer) As T
-        Return CType(CType(Field(f1, name), Array).GetValue(part), T)
-    End Function
-
     <Fact>
     Public Sub RenamingThePerformanceWritesTwentyBytesAndTheCache()
         Dim f1 = Connect()
@@ -25,7 +21,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub PartTableSwitchesNotesSoloAndArpeggioAndTheKnobs()
         Dim f1 = Connect()
-        Dim pno = Cell(Of Label)(f1, "pno", 1)
+        Dim pno = Item(Of Label)(f1, "pno", 1)
         Invoke(f1, "pno_click", pno, EventArgs.Empty)
         Assert.Equal(Color.Transparent, pno.BackColor)
         Assert.False(CType(Field(f1, "shouldNoteOnOff"), Boolean())(1))
@@ -33,20 +29,20 @@ Public Class MainWindowTests
         Assert.Equal(Color.Pink, pno.BackColor)
 
         Dim solo = CType(Field(f1, "solo"), Boolean())
-        Invoke(f1, "psolo_click", Cell(Of Label)(f1, "psolo", 2), EventArgs.Empty)
+        Invoke(f1, "psolo_click", Item(Of Label)(f1, "psolo", 2), EventArgs.Empty)
         Assert.True(solo(2) AndAlso Not solo(1) AndAlso solo(16))
-        Invoke(f1, "psolo_click", Cell(Of Label)(f1, "psolo", 0), EventArgs.Empty)
+        Invoke(f1, "psolo_click", Item(Of Label)(f1, "psolo", 0), EventArgs.Empty)
         Assert.True(solo(0) AndAlso Not solo(2))
-        Invoke(f1, "psolo_click", Cell(Of Label)(f1, "psolo", 0), EventArgs.Empty)
+        Invoke(f1, "psolo_click", Item(Of Label)(f1, "psolo", 0), EventArgs.Empty)
         Assert.True(solo.Take(16).All(Function(s) s) AndAlso Not solo(16))
 
         ClearLog()
         Dim arp = Block(f1, 1, &H31, &H61)
-        Cell(Of CheckBox)(f1, "arpSw", 1).Checked = False
-        Cell(Of CheckBox)(f1, "arpOnlySw", 1).Checked = True
-        Cell(Of ComboBox)(f1, "arpHold", 1).SelectedIndex = 2
-        Turn(Cell(Of CustomKnob)(f1, "var", 1), 90)
-        Turn(Cell(Of CustomKnob)(f1, "rev", 1), 33)
+        Item(Of CheckBox)(f1, "arpSw", 1).Checked = False
+        Item(Of CheckBox)(f1, "arpOnlySw", 1).Checked = True
+        Item(Of ComboBox)(f1, "arpHold", 1).SelectedIndex = 2
+        Turn(Item(Of CustomKnob)(f1, "var", 1), 90)
+        Turn(Item(Of CustomKnob)(f1, "rev", 1), 33)
         Assert.Equal({
             Hex(&HF0, &H43, &H10, &H7F, &H1C, 2, &H31, &H61, 0, 0, &HF7),
             Hex(&HF0, &H43, &H10, &H7F, &H1C, 2, &H31, &H61, 3, 1, &HF7),
@@ -57,20 +53,20 @@ Public Class MainWindowTests
         Dim p = Block(f1, 1, &H31, 1)
         Assert.Equal({90, 33}, {&H2A, &H29}.Select(Function(o) CInt(f1.DumpP(1)(p + o))))
         f1.GetCurrent.PerformClick()
-        Assert.Equal(90, Cell(Of CustomKnob)(f1, "var", 1).Value)
-        Assert.Equal(33, Cell(Of CustomKnob)(f1, "rev", 1).Value)
+        Assert.Equal(90, Item(Of CustomKnob)(f1, "var", 1).Value)
+        Assert.Equal(33, Item(Of CustomKnob)(f1, "rev", 1).Value)
         Release(f1)
     End Sub
 
     <Fact>
     Public Sub KeyboardPlaysTheEnabledUnmutedPartsAndShowsIncomingNotes()
         Dim f1 = Connect()
-        Invoke(f1, "pno_click", Cell(Of Label)(f1, "pno", 2), EventArgs.Empty)
+        Invoke(f1, "pno_click", Item(Of Label)(f1, "pno", 2), EventArgs.Empty)
         ClearLog()
         Invoke(f1, "kbd_keyOn", Nothing, New keyOnOffEventargs(60, 100))
         Invoke(f1, "kbd_keyOff", Nothing, New keyOnOffEventargs(60, 0))
         Assert.Equal({"90 3C 64", "91 3C 64", "90 3C 00", "91 3C 00"}, Sent())
-        Invoke(f1, "psolo_click", Cell(Of Label)(f1, "psolo", 1), EventArgs.Empty)
+        Invoke(f1, "psolo_click", Item(Of Label)(f1, "psolo", 1), EventArgs.Empty)
         ClearLog()
         Invoke(f1, "kbd_keyOn", Nothing, New keyOnOffEventargs(62, 80))
         Assert.Equal({"91 3E 50"}, Sent())
@@ -112,7 +108,7 @@ Public Class MainWindowTests
         Invoke(f1, "DispPerformance")
         Assert.Contains(Sent(), Function(l) l.StartsWith("F0 43 00 7F 1C 00 65 02 41 04 00"))
         Assert.Equal("Sample AWM Part", f1.pname(4).Text.Trim())
-        Assert.Equal({"Piano", "Acoustic", "AWM"}, {"cat", "subcat", "ptype"}.Select(Function(n) Cell(Of Control)(f1, n, 4).Text))
+        Assert.Equal({"Piano", "Acoustic", "AWM"}, {"cat", "subcat", "ptype"}.Select(Function(n) Item(Of Control)(f1, n, 4).Text))
         Assert.True(Block(f1, 4, &H41, &H74) > 0)
         Release(f1)
     End Sub
@@ -121,7 +117,7 @@ Public Class MainWindowTests
     Public Sub LoadDoesNothingUnlessConnectedToTheInstrument()
         Dim f1 = Connect("Other Synth")
         ClearLog()
-        Invoke(f1, "pload_click", Cell(Of Button)(f1, "pload", 4), EventArgs.Empty)
+        Invoke(f1, "pload_click", Item(Of Button)(f1, "pload", 4), EventArgs.Empty)
         Assert.Empty(Sent())
         Release(f1)
     End Sub
@@ -135,7 +131,7 @@ Public Class MainWindowTests
                                    a.AcceptButton.PerformClick()
                                End Sub)
         f1.AboutBtn.PerformClick()
-        Assert.Contains("MONTAGE Editor", shown)
+        Assert.Equal("About MontageEditor", shown)
         Release(f1)
     End Sub
 End Class

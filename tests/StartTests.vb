@@ -1,8 +1,4 @@
 Public Class StartTests
-    Public Shared Function Cell(f1 As Form1, name As String, part As Integer) As Control
-        Return CType(Field(f1, name), Control())(part)
-    End Function
-
     <Fact>
     Public Sub StartListsThePortsLoadsTheListsAndBuildsTableAndKeyboard()
         Dim f1 As New Form1
@@ -13,7 +9,7 @@ Public Class StartTests
         Assert.Equal(5, f1.ArpList.Count)
         Assert.NotEmpty(f1.EffectParam)
         Assert.Same(f1.PerformanceTBL, f1.pname(15).Parent)
-        Assert.Same(f1.PerformanceTBL, Cell(f1, "pload", 15).Parent)
+        Assert.Same(f1.PerformanceTBL, Item(Of Control)(f1, "pload", 15).Parent)
         Dim kbd = Assert.IsType(Of Keyboard)(f1.KeyboardPanel.Controls(0))
         Assert.NotNull(kbd.keyPict(60).Image)
         Release(f1)
@@ -26,8 +22,8 @@ Public Class StartTests
         Assert.Equal(1, f1.Online)
         Assert.Equal("Sample Performance", f1.PerformanceName.Text.Trim())
         Assert.Equal({"Sample AWM Part", "Sample FM Part", "Sample Drum Part", ""}, f1.pname.Take(4).Select(Function(b) b.Text.Trim()))
-        Assert.Equal({"Piano", "Keyboard", "Drum / Perc"}, {0, 1, 2}.Select(Function(i) Cell(f1, "cat", i).Text))
-        Assert.Equal({"Acoustic", "FM Piano", "Drums"}, {0, 1, 2}.Select(Function(i) Cell(f1, "subcat", i).Text))
+        Assert.Equal({"Piano", "Keyboard", "Drum / Perc"}, {0, 1, 2}.Select(Function(i) Item(Of Control)(f1, "cat", i).Text))
+        Assert.Equal({"Acoustic", "FM Piano", "Drums"}, {0, 1, 2}.Select(Function(i) Item(Of Control)(f1, "subcat", i).Text))
         Assert.Equal({"AWM", "FM", "Drum"}, {0, 1, 2}.Select(Function(i) f1.ptype(i).Text))
         Assert.Equal(0, f1.RecvLenP(3))
         Assert.False(f1.LocalControlSw.Checked)

@@ -11,15 +11,11 @@ Public Class SubDialogTests
         list.Items.Cast(Of ListViewItem).First(Function(i) i.SubItems(1).Text = name).Selected = True
     End Sub
 
-    Private Shared Function Item(f2 As Form2, name As String, index As Integer) As Control
-        Return CType(Field(f2, name), Control())(index)
-    End Function
-
     ''' <summary>Clicks the element's name button on AWMEdit and chooses the waveform in WaveSearch.</summary>
     Private Shared Sub ChooseWaveform(f2 As Form2, element As Integer, name As String)
         f2.SelectedTab.SelectedIndex = 6
         OnDialog(Of WaveSearch)(Sub(w) Choose(w, w.WaveformList, name))
-        CType(Item(f2, "ElName", element), Button).PerformClick()
+        CType(Item(Of Control)(f2, "ElName", element), Button).PerformClick()
     End Sub
 
     <Fact>
@@ -36,8 +32,8 @@ Public Class SubDialogTests
                                                                    ClearLog()
                                                                    Choose(w, w.WaveformList, "Sample Strings 1")
                                                                End Sub)
-                                       CType(Item(f2, "ElName", 2), Button).PerformClick()
-                                       shown = Item(f2, "ElName", 2).Text
+                                       CType(Item(Of Control)(f2, "ElName", 2), Button).PerformClick()
+                                       shown = Item(Of Control)(f2, "ElName", 2).Text
                                    End Sub)
         Assert.Equal({"Sample Bass 1"}, bass)
         Assert.Equal({"Sample Strings 1"}, found)
@@ -74,8 +70,8 @@ Public Class SubDialogTests
                                                                   ClearLog()
                                                                   Choose(a, a.ArpList, "Sample Arp 5")
                                                               End Sub)
-                                       CType(Item(f2, "ArpName", 3), Button).PerformClick()
-                                       shown = Item(f2, "ArpName", 3).Text
+                                       CType(Item(Of Control)(f2, "ArpName", 3), Button).PerformClick()
+                                       shown = Item(Of Control)(f2, "ArpName", 3).Text
                                    End Sub)
         Assert.Equal({"Sample Arp 4"}, filtered)
         Assert.Equal({"Sample Arp 5"}, found)
@@ -114,7 +110,7 @@ Public Class SubDialogTests
                                         f2.CBPartNo.SelectedItem = "2"
                                         f2.SelectedTab.SelectedIndex = 9
                                         OnDialog(Of ArpSearch)(Sub(a) Choose(a, a.ArpList, "Sample Arp 2"))
-                                        CType(Item(f2, "ArpName", 0), Button).PerformClick()
+                                        CType(Item(Of Control)(f2, "ArpName", 0), Button).PerformClick()
                                     End Sub)
         Assert.Equal({"F0 43 10 7F 1C 02 41 00 03 00 07 F7", "F0 43 10 7F 1C 02 31 61 45 00 02 F7", "F0 43 10 7F 1C 02 30 47 00 00 F7"}, Sent())
         Release(f1)
@@ -126,7 +122,7 @@ Public Class SubDialogTests
         ClearLog()
         OnDialog(Of MotionSeq)(Sub(ms)
                                    OnDialog(Of Form2)(Sub(f2) ChooseWaveform(f2, 1, "Sample Pad 1"))
-                                   CType(Field(ms, "CaBtn"), Button())(1).PerformClick()
+                                   Item(Of Button)(ms, "CaBtn", 1).PerformClick()
                                End Sub)
         f1.MotionSeqEdit.PerformClick()
         Assert.Contains("F0 43 10 7F 1C 02 41 10 03 00 07 F7", Sent())

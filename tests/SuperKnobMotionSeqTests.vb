@@ -47,7 +47,7 @@ Public Class SuperKnobMotionSeqTests
                 Dim i = index
                 Dim openEditor As Action(Of Form) = Sub(d)
                                                         OnDialog(Of Form2)(Sub(f2) opened.Add(f2.PartNo & " " & f2.SelectedTab.SelectedTab.Text))
-                                                        CType(Field(d, "CaBtn"), Button())(i).PerformClick()
+                                                        Item(Of Button)(d, "CaBtn", i).PerformClick()
                                                     End Sub
                 If dialogButton Is f1.SuperKnobEdit Then OnDialog(Of SuperKnob)(openEditor) Else OnDialog(Of MotionSeq)(openEditor)
                 dialogButton.PerformClick()
@@ -100,8 +100,8 @@ Public Class SuperKnobMotionSeqTests
         Dim f1 = Connect()
         Dim shown As String = Nothing
         OnDialog(Of MotionSeq)(Sub(ms)
-                                   OnDialog(Of Form2)(Sub(f2) CType(Field(f2, "Source"), ComboBox())(2).SelectedIndex = 20)
-                                   CType(Field(ms, "CaBtn"), Button())(0).PerformClick()
+                                   OnDialog(Of Form2)(Sub(f2) Item(Of ComboBox)(f2, "Source", 2).SelectedIndex = 20)
+                                   Item(Of Button)(ms, "CaBtn", 0).PerformClick()
                                    shown = Tree(ms.MotionSeqTreeView)
                                End Sub)
         f1.MotionSeqEdit.PerformClick()
