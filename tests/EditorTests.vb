@@ -57,6 +57,24 @@ Public Class EditorTests
     End Sub
 
     <Fact>
+    Public Sub EveryPageOpensForCommonAndEachPartType()
+        Dim f1 = Connect()
+        Dim opened As New List(Of String)
+        Messages.Clear()
+        For Each part In {-1, 0, 1, 2}
+            Edit(f1, part, 0, Sub(f2)
+                                  For page = 1 To 9
+                                      f2.SelectedTab.SelectedIndex = page
+                                  Next
+                                  opened.Add(f2.PartType & " " & f2.TBPartName.Text.Trim())
+                              End Sub)
+        Next
+        Assert.Equal({"Common Common", "AWM Sample AWM Part", "FM Sample FM Part", "Drum Sample Drum Part"}, opened)
+        Assert.Empty(Messages)
+        Release(f1)
+    End Sub
+
+    <Fact>
     Public Sub GeneralPage()
         Dim f1 = Connect()
         Check(f1, -1, 0, Function(f2) At(f2.VolumePanPanel, 0, 0), 90, "F0 43 10 7F 1C 02 30 4E 01 5A F7", &H30, &H4E, 1, 90)
