@@ -1241,11 +1241,12 @@ CONT:
     End Sub
 
     ''' <summary>
-    ''' Replaces the part's cached dump with the file's bytes and sends them back as individual
-    ''' blocks. It is called only while Online is 1.
+    ''' Replaces the part's cached dump with the file's bytes, keeping the buffer's full size, and
+    ''' sends them back as individual blocks. It is called only while Online is 1.
     ''' </summary>
     Private Sub pfileload(partno As Integer, fname As String)
         DumpP(partno) = File.ReadAllBytes(fname)
+        ReDim Preserve DumpP(partno)(10000)
 
         Dim l As Integer
         Dim pat As Integer
@@ -1325,17 +1326,19 @@ CONT:
     End Sub
 
     ''' <summary>
-    ''' Reloads the files written by the last dump. The arrays are replaced by arrays sized to each
-    ''' file.
+    ''' Reloads the files written by the last dump. The arrays keep their full size, so a later
+    ''' read of a larger dump still fits.
     ''' </summary>
     Private Sub BtnReadDump_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnReadDump.Click
         Dim partno As Integer
         DumpC = File.ReadAllBytes(GetSettingPath() & "Dump_C.bin")
+        ReDim Preserve DumpC(10000)
         Dim finfo As New FileInfo(GetSettingPath() & "Dump_C.bin")
         RecvLenC = finfo.Length
 
         For partno = 0 To 15
             DumpP(partno) = File.ReadAllBytes(GetSettingPath() & "Dump_" & partno.ToString & ".bin")
+            ReDim Preserve DumpP(partno)(10000)
             finfo = New FileInfo(GetSettingPath() & "Dump_" & partno.ToString & ".bin")
             RecvLenP(partno) = finfo.Length
         Next

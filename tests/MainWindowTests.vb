@@ -114,6 +114,30 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub LoadedPartReplacesTheInstrumentsPartAndALargerPartIsReadAgain()
+        Dim f1 = Connect()
+        Messages.Clear()
+        Dim awm = Path.Combine(Base, "awm.mep"), fm = Path.Combine(Base, "fm.mep")
+        Invoke(f1, "pfilesave", 0, awm)
+        Invoke(f1, "pfilesave", 1, fm)
+        Invoke(f1, "pfileload", 0, fm)
+        Invoke(f1, "GetCurrentBuffer", 0)
+        Invoke(f1, "DispPerformance")
+        Assert.Equal({"Sample FM Part", "FM"}, {f1.pname(0).Text.Trim(), Item(Of Control)(f1, "ptype", 0).Text})
+        ' The instrument's own change: the AWM part's blocks, still addressed to part 1.
+        Dim data = File.ReadAllBytes(awm), start = 0
+        For i = 0 To data.Length - 1
+            If data(i) <> &HF7 Then Continue For
+            Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, data.Skip(start).Take(i - start + 1).ToArray(), i - start + 1)
+            start = i + 1
+        Next
+        f1.GetCurrent.PerformClick()
+        Assert.Equal({"Sample AWM Part", "AWM"}, {f1.pname(0).Text.Trim(), Item(Of Control)(f1, "ptype", 0).Text})
+        Assert.Empty(Messages)
+        Release(f1)
+    End Sub
+
+    <Fact>
     Public Sub LoadDoesNothingUnlessConnectedToTheInstrument()
         Dim f1 = Connect("Other Synth")
         ClearLog()

@@ -67,6 +67,12 @@ static void add_block(Dump *d, const unsigned char *b, int len)
     d->blocks[d->count++] = m;
 }
 
+static void clear_dump(Dump *d)
+{
+    for (int i = 0; i < d->count; i++) free(d->blocks[i]);
+    d->count = 0;
+}
+
 /* Splits a file of bulk blocks (each F0 .. F7) into the dump. */
 static void load_dump(Dump *d, const char *path)
 {
@@ -87,10 +93,7 @@ static void load_memory(void)
 {
     const char *dir = getenv("MIDIIO_MEMORY");
     char path[4096];
-    for (int w = 0; w < 17; w++) {
-        for (int i = 0; i < dumps[w].count; i++) free(dumps[w].blocks[i]);
-        dumps[w].count = 0;
-    }
+    for (int w = 0; w < 17; w++) clear_dump(&dumps[w]);
     nsys = 0;
     qhead = qtail = 0;
     input_pos = 0;
@@ -182,6 +185,12 @@ static int part_of(int ah, int am)
 static void store_block(const unsigned char *b, int len)
 {
     int which;
+    if (len >= 13 && b[8] == 0x0E && b[9] == 0x52 && b[10] < 16) {
+        /* A part's bulk header starts that part's dump anew: the blocks that follow make it up. */
+        clear_dump(&dumps[b[10]]);
+        add_block(&dumps[b[10]], b, len);
+        return;
+    }
     if (len < 13 || b[8] == 0x0E || b[8] == 0x0F) return;
     for (int w = 0; w < 17; w++)
         for (int i = 0; i < dumps[w].count; i++) {
