@@ -197,6 +197,7 @@ Public Class MotionSeq
 
             CaBtn(Row) = New Button
             CaBtn(Row).Width = 120
+            CaBtn(Row).Margin = New Padding(0)
             CaBtn(Row).BackColor = Color.FromArgb(82, 144, 139)
             CaBtn(Row).ForeColor = Color.White
             If Row = 0 Then

@@ -138,10 +138,12 @@ Public Class RangeBar
         g.Clear(BackColor)
         Image = Canvas
 
+        ' The labels are one line of text high; they start 2 pixels above the middle so that the
+        ' text stays inside the 3D border, just below the bar's line.
         ValueLabel1 = New Label
         ValueLabel1.Width = width / 2 - 2
-        ValueLabel1.Height = height / 2 - 2
-        ValueLabel1.Top = height / 2
+        ValueLabel1.Height = height / 2
+        ValueLabel1.Top = height / 2 - 2
         ValueLabel1.Left = 0
         ValueLabel1.TextAlign = ContentAlignment.MiddleLeft
         ValueLabel1.ForeColor = Color.Black
@@ -149,8 +151,8 @@ Public Class RangeBar
 
         ValueLabel2 = New Label
         ValueLabel2.Width = width / 2 - 2
-        ValueLabel2.Height = height / 2 - 2
-        ValueLabel2.Top = height / 2
+        ValueLabel2.Height = height / 2
+        ValueLabel2.Top = height / 2 - 2
         ValueLabel2.Left = width / 2
         ValueLabel2.TextAlign = ContentAlignment.MiddleLeft
         ValueLabel2.ForeColor = Color.Black

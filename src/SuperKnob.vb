@@ -38,6 +38,7 @@ Public Class SuperKnob
         For i As Integer = 0 To 16
             CaBtn(i) = New Button()
             CaBtn(i).Width = 120
+            CaBtn(i).Margin = New Padding(0)
             CaBtn(i).BackColor = Color.FromArgb(82, 144, 139)
             CaBtn(i).ForeColor = Color.White
             If i = 0 Then

@@ -138,7 +138,7 @@ Public Class CustomKnob
 
         ValueLabel = New Label
         ValueLabel.Width = 100
-        ValueLabel.Height = 12
+        ValueLabel.Height = 14
         ValueLabel.Top = ((height - ValueLabel.Height) / 2) - 1
         ValueLabel.Left = height
         ValueLabel.Text = v2tf.Invoke(Value, arg)
