@@ -24,8 +24,8 @@ Partial Public Class Form2
         ' of the many Add calls.
         Me.CTable.SuspendLayout()
         ' Clearing both tables makes each call rebuild the grid only from the current dump.
-        Me.CTable.Controls.Clear()
-        Me.CSTable.Controls.Clear()
+        Me.CTable.Controls.ClearAndDispose()
+        Me.CSTable.Controls.ClearAndDispose()
 
         'Control No
         For i = 0 To 15

@@ -47,12 +47,13 @@ Partial Public Class Form2
         End If
         ' Panels are cleared before the part check, so a part that is not a drum part leaves the
         ' panels empty instead of showing the previous key.
-        DrumKeyNamePanel.Controls.Clear()
-        DrumKeyParamPanel.Controls.Clear()
-        DrumKeyLPPanel.Controls.Clear()
-        DrumKeyEGPanel.Controls.Clear()
-        DrumKeyFPanel.Controls.Clear()
-        DrumKeyEQPanel.Controls.Clear()
+        DrumKeyNamePanel.Controls.ClearAndDispose()
+        DrumKeyParamPanel.Controls.ClearAndDispose()
+        DrumKeyLPPanel.Controls.ClearAndDispose()
+        DrumKeyEGPanel.Controls.ClearAndDispose()
+        DrumKeyFPanel.Controls.ClearAndDispose()
+        DrumKeyEQPanel.Controls.ClearAndDispose()
+        DrumKeyEGCanvas.Image?.Dispose()
         DrumKeyEGCanvas.Image = Nothing
         Dim tempDrum() As Byte = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H50, &H0, &H0}
         Dim off As Integer

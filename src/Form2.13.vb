@@ -156,7 +156,7 @@ Partial Public Class Form2
 
         ' Dropping every control, including the type combo box, lets each EQ type lay out only its
         ' own knobs. Types above 1 show only the combo box.
-        DrumKeyEQPanel.Controls.Clear()
+        DrumKeyEQPanel.Controls.ClearAndDispose()
 
         SearchSeq = {&HF0, &H43, &H0, &H7F, &H1C, 255, 255, ProductId, &H50, &H0, &H0}
         ' Bytes 8 and 9 take the same address bytes that the parameter writes use, so the search
@@ -309,6 +309,7 @@ Partial Public Class Form2
         For i As Integer = 0 To 3
             g.DrawEllipse(Pens.Yellow, points(i).X - 3, points(i).Y - 3, 5, 5)
         Next
+        DrumKeyEGCanvas.Image?.Dispose()
         DrumKeyEGCanvas.Image = bm
         g.Dispose()
         curvePen.Dispose()

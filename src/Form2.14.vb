@@ -10,7 +10,7 @@ Partial Public Class Form2
         ' pick the common block or the part block.
         Dim MsgGetInserationALen As Byte() = {&HF0, &H43, 0, &H7F, &H1C, &HFF, &HFF, ProductId, 49, &H20, 0} ' TX6 specify as FF
         Dim insAtypecat, insAtype, insApreset As Integer
-        InsAPanel.Controls.Clear()
+        InsAPanel.Controls.ClearAndDispose()
         If PartNo = -1 Then
             ' Common settings match with &H30 and &H43 in bytes 8 and 9.
             MsgGetInserationALen(8) = &H30
@@ -33,7 +33,7 @@ Partial Public Class Form2
             Dim c2 As ComboBox
             ' Stays 0 when no Type row matches the dump, so the first type is shown.
             Dim selectindex As Integer
-            InsAPanel.Controls.Clear()
+            InsAPanel.Controls.ClearAndDispose()
             c1 = New ComboBox
             c1.Width = 200
             c2 = New ComboBox
@@ -161,7 +161,7 @@ Partial Public Class Form2
             Dim c1 As ComboBox
             Dim c2 As ComboBox
             Dim selectindex As Integer
-            InsAPanel.Controls.Clear()
+            InsAPanel.Controls.ClearAndDispose()
             c1 = New ComboBox
             c1.Width = 200
             c2 = New ComboBox

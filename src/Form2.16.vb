@@ -6,7 +6,7 @@ Partial Public Class Form2
 
     Private Sub DispInsB()
 
-        InsBPanel.Controls.Clear()   'Funcパネルをクリア
+        InsBPanel.Controls.ClearAndDispose()   'Funcパネルをクリア
 
         ' PartNo -1 selects the shared (common) block; any other value is a part number used to
         ' pick that part's dump and address.
@@ -41,7 +41,7 @@ Partial Public Class Form2
             f1.ADInsBType = rv
             preset = f1.DumpC(o + 2)
 
-            InsBPanel.Controls.Clear()
+            InsBPanel.Controls.ClearAndDispose()
 
             ComboBox1 = New ComboBox
             ComboBox1.Width = 200
@@ -191,7 +191,7 @@ Partial Public Class Form2
             f1.InsBType(PartNo) = rv
             preset = f1.DumpP(PartNo)(o + 2)
 
-            InsBPanel.Controls.Clear()
+            InsBPanel.Controls.ClearAndDispose()
 
             Dim ComboBox1 As New ComboBox
             ComboBox1.Width = 200

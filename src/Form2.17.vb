@@ -116,7 +116,7 @@ Partial Public Class Form2
     End Sub
 
     Private Sub DispRev()
-        RevPanel.Controls.Clear()
+        RevPanel.Controls.ClearAndDispose()
         Dim idx2 As Integer
         Dim addr() As Byte = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H30, &H41, &H0}
         ' A negative result means the header is not in the first RecvLenC bytes of the dump.
@@ -142,7 +142,7 @@ Partial Public Class Form2
             IsRevOn.Checked = False
         End If
 
-        RevPanel.Controls.Clear()
+        RevPanel.Controls.ClearAndDispose()
         Dim tmp As Integer
 
         Dim sync As New ComboBox

@@ -2,7 +2,7 @@ Partial Public Class Form2
     Inherits System.Windows.Forms.Form
 
     Private Sub DispVar()
-        VarPanel.Controls.Clear()
+        VarPanel.Controls.ClearAndDispose()
         Dim i, j As Integer
 
         ' The search key is the 11-byte header of the variation block, with ProductId at position
@@ -29,7 +29,7 @@ Partial Public Class Form2
         Else
             IsVarOn.Checked = False
         End If
-        VarPanel.Controls.Clear()
+        VarPanel.Controls.ClearAndDispose()
         Dim VarTypeSelectedindex As Integer
 
         Dim VarTypeList As New ComboBox

@@ -7,7 +7,7 @@ Partial Public Class Form2
         Dim offset As Integer
         Dim cntrl1 As ComboBox
         Dim cntrl2 As ComboBox
-        MfxPanel.Controls.Clear()
+        MfxPanel.Controls.ClearAndDispose()
         Dim IdMfx As Byte() = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H30, &H46, 0}
         offset = f1.ByteSearch(f1.DumpC, RecvLenC, IdMfx, IdMfx.Length, 0)
         If offset < 0 Then
@@ -27,7 +27,7 @@ Partial Public Class Form2
         Else
             IsMfxOn.Checked = False
         End If
-        MfxPanel.Controls.Clear()
+        MfxPanel.Controls.ClearAndDispose()
         Dim ctr As Integer
         cntrl1 = New ComboBox
         cntrl1.Width = 200

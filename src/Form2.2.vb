@@ -22,8 +22,9 @@ Partial Public Class Form2
         Dim Message(10) As Byte
         ' Both panels are cleared first, so a repeat call after an algorithm change does not stack
         ' a second set of controls.
-        FMEditPanel1.Controls.Clear()
-        FMEditPanel2.Controls.Clear()
+        FMEditPanel1.Controls.ClearAndDispose()
+        FMEditPanel2.Controls.ClearAndDispose()
+        FMEGCanvas.Image?.Dispose()
         FMEGCanvas.Image = Nothing
         Message = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H48, &H0, &H0}
         If PartNo <> -1 AndAlso PartType = "FM" Then
@@ -47,6 +48,7 @@ Partial Public Class Form2
             AlgorithmPicture.Padding = New Padding(1, 1, 1, 1)
             AlgorithmPicture.Dock = DockStyle.Fill
             AlgorithmPicture.SizeMode = PictureBoxSizeMode.StretchImage
+            AlgorithmPicture.Image?.Dispose()
             AlgorithmPicture.Image = resources.GetObject("al" + (Buf + 1).ToString("D2"))
             Feedback = New CustomKnob(100, 28, 0, 7, Color.Navy, Color.White, Color.ForestGreen, Nothing, Nothing)
             Feedback.Value = f1.DumpP(PartNo)(BufAddr + 80)
@@ -336,9 +338,9 @@ Partial Public Class Form2
     Private Sub DispFMEdit()
         Dim i As Integer
         Dim Message(10) As Byte
-        FMEditPanel4.Controls.Clear()
-        FMEditPanel3.Controls.Clear()
-        FMEditPanel5.Controls.Clear()
+        FMEditPanel4.Controls.ClearAndDispose()
+        FMEditPanel3.Controls.ClearAndDispose()
+        FMEditPanel5.Controls.ClearAndDispose()
         Message = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H48, &H0, &H0}
         If PartNo <> -1 AndAlso PartType = "FM" Then
             For i = 0 To 3

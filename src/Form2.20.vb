@@ -8,7 +8,7 @@ Partial Public Class Form2
     ''' </summary>
     Private Sub DispMEQ()
         ' Old controls are removed first, so their handlers no longer fire after a rebuild.
-        MEQPanel.Controls.Clear()
+        MEQPanel.Controls.ClearAndDispose()
         Dim ad As Integer
         ' 11-byte header to find in the dump, with ProductId at index 7.
         Dim fnd As Byte() = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId,

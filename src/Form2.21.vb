@@ -21,13 +21,13 @@ Partial Public Class Form2
         ' previous combination's or part's controls out of the cells. A panel that a branch does
         ' not refill stays empty. In combination view that is PB, Portamento and EQ3. For parts
         ' that are neither AWM nor FM it is PB, Portamento, FEG and AEG.
-        VolumePanPanel.Controls.Clear()
-        PBPanel.Controls.Clear()
-        PortaPanel.Controls.Clear()
-        G_FEGPanel.Controls.Clear()
-        G_AEGPanel.Controls.Clear()
-        EQ3Panel.Controls.Clear()
-        EQ2Panel.Controls.Clear()
+        VolumePanPanel.Controls.ClearAndDispose()
+        PBPanel.Controls.ClearAndDispose()
+        PortaPanel.Controls.ClearAndDispose()
+        G_FEGPanel.Controls.ClearAndDispose()
+        G_AEGPanel.Controls.ClearAndDispose()
+        EQ3Panel.Controls.ClearAndDispose()
+        EQ2Panel.Controls.ClearAndDispose()
 
         ' b is an 11-byte pattern used to find a block in the dump. b(7) comes from ProductId, so
         ' the received data must carry that id. Bytes 8 and 9 are overwritten in each branch to

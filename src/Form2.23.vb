@@ -10,12 +10,12 @@ Partial Public Class Form2
         Dim idx() As Byte
         Dim c As Integer
 
-        PartLFOPanel1.Controls.Clear()
-        PartLFOPanel2.Controls.Clear()
-        PartLFOPanel3.Controls.Clear()
-        PartLFOPanel4.Controls.Clear()
-        FMLFO2Panel1.Controls.Clear()
-        FMLFO2Panel2.Controls.Clear()
+        PartLFOPanel1.Controls.ClearAndDispose()
+        PartLFOPanel2.Controls.ClearAndDispose()
+        PartLFOPanel3.Controls.ClearAndDispose()
+        PartLFOPanel4.Controls.ClearAndDispose()
+        FMLFO2Panel1.Controls.ClearAndDispose()
+        FMLFO2Panel2.Controls.ClearAndDispose()
 
         ' This is the 11-byte header pattern searched for in the part's dump. Only bytes 8 and 9
         ' change between searches, and the rest is reused as is for each block.

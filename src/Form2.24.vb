@@ -138,8 +138,8 @@ Partial Public Class Form2
 
         ' The panels are cleared first so that a redraw does not leave the previous controls
         ' stacked under the new ones.
-        FMLFO2Panel1.Controls.Clear()
-        FMLFO2Panel2.Controls.Clear()
+        FMLFO2Panel1.Controls.ClearAndDispose()
+        FMLFO2Panel2.Controls.ClearAndDispose()
         'search last position
         Dat(8) = &H48
         Dat(9) = PartNo

@@ -25,8 +25,8 @@ Partial Public Class Form2
         Next
         ' Both panels are emptied first. Otherwise the controls from the last selection would stay
         ' next to the new ones. The filter panel is only filled again in the filter EG branch.
-        FMEditPanel3.Controls.Clear()
-        FMEditPanel5.Controls.Clear()
+        FMEditPanel3.Controls.ClearAndDispose()
+        FMEditPanel5.Controls.ClearAndDispose()
         ' This is the 11-byte header (indexes 0 to 10) that is searched for in the dump. Bytes 8
         ' and 9 are set again in each branch to pick the block to find.
         Dim SendData(10) As Byte

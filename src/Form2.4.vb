@@ -454,6 +454,7 @@ Partial Public Class Form2
         Next
         g.DrawEllipse(Pens.Yellow, p4.X - 3, p4.Y - 3, 5, 5)
         g.DrawEllipse(Pens.Yellow, p5.X - 3, p5.Y - 3, 5, 5)
+        FMEGCanvas.Image?.Dispose()
         FMEGCanvas.Image = bmp
         g.Dispose()
         pen1.Dispose()
@@ -527,6 +528,7 @@ Partial Public Class Form2
         Next
         g.DrawEllipse(Pens.Yellow, p4.X - 3, p4.Y - 3, 5, 5)
         g.DrawEllipse(Pens.Yellow, p5.X - 3, p5.Y - 3, 5, 5)
+        FMEGCanvas.Image?.Dispose()
         FMEGCanvas.Image = bmp
         g.Dispose()
         pen1.Dispose()
@@ -582,6 +584,7 @@ Partial Public Class Form2
         For i = 0 To 2
             g.DrawEllipse(Pens.Yellow, pp(i).X - 3, pp(i).Y - 3, 5, 5)
         Next
+        FMEGCanvas.Image?.Dispose()
         FMEGCanvas.Image = bmp
         g.Dispose()
         pen1.Dispose()

@@ -75,6 +75,7 @@ Partial Public Class Form2
         g.DrawEllipse(Pens.Yellow, FMG2.X - 3, FMG2.Y - 3, 5, 5)
         g.DrawEllipse(Pens.Yellow, FMG3.X - 3, FMG3.Y - 3, 5, 5)
 
+        FMEGCanvas.Image?.Dispose()
         FMEGCanvas.Image = bm
         ' Only the drawing objects are disposed; bm stays alive as the canvas image.
         g.Dispose()
@@ -92,11 +93,11 @@ Partial Public Class Form2
 
         ' The panels are cleared before the early exits, so non-AWM or unselected parts leave no
         ' stale buttons.
-        AWMEditPanel2.Controls.Clear()
-        AWMEditPanel3.Controls.Clear()
-        AWMEditPanel4.Controls.Clear()
-        AWMEditPanel5.Controls.Clear()
-        AWMEditPanel6.Controls.Clear()
+        AWMEditPanel2.Controls.ClearAndDispose()
+        AWMEditPanel3.Controls.ClearAndDispose()
+        AWMEditPanel4.Controls.ClearAndDispose()
+        AWMEditPanel5.Controls.ClearAndDispose()
+        AWMEditPanel6.Controls.ClearAndDispose()
 
         If PartNo = -1 Then Exit Sub
 

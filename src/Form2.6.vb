@@ -22,8 +22,8 @@ Partial Public Class Form2
 
         ' Removes the previous element's controls before new ones are added, since Add places each
         ' control into a fixed column and row.
-        AWMEditPanel3.Controls.Clear()
-        AWMEditPanel4.Controls.Clear()
+        AWMEditPanel3.Controls.ClearAndDispose()
+        AWMEditPanel4.Controls.ClearAndDispose()
         ' This is the 11-byte header that ByteSearch looks for in the part dump. Bytes 8 and 9 are
         ' overwritten before each search. Byte 8 picks the block and byte 9 packs the element into
         ' the high nibble and PartNo into the low one. For example, element 2 of part 3 gives
@@ -250,8 +250,8 @@ Partial Public Class Form2
 
         ' This part runs for every envelope choice, so the LFO and EQ panels always follow the
         ' selected element.
-        AWMEditPanel5.Controls.Clear()
-        AWMEditPanel6.Controls.Clear()
+        AWMEditPanel5.Controls.ClearAndDispose()
+        AWMEditPanel6.Controls.ClearAndDispose()
         ' The LFO and EQ values come from block &H42, whatever block the branch above used.
         sendcodeEG(8) = &H42
         sendcodeEG(9) = 16 * i + PartNo

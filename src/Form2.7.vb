@@ -559,6 +559,7 @@ Partial Public Class Form2
 
         ' img1 is not disposed here because the PictureBox keeps displaying it. The Graphics and
         ' pens are needed only for drawing.
+        EGCanvas.Image?.Dispose()
         EGCanvas.Image = img1
         g.Dispose()
         mainPen.Dispose()
@@ -647,6 +648,7 @@ Partial Public Class Form2
         g.DrawEllipse(Pens.Yellow, p1.X - 3, p1.Y - 3, 5, 5)
         g.DrawEllipse(Pens.Yellow, p2.X - 3, p2.Y - 3, 5, 5)
 
+        EGCanvas.Image?.Dispose()
         EGCanvas.Image = img1
 
         g.Dispose()

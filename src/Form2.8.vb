@@ -70,6 +70,7 @@ Partial Public Class Form2
         g.DrawEllipse(Pens.Yellow, pnt2.X - 3, pnt2.Y - 3, 5, 5)
         ' The bitmap is handed to the canvas and left undisposed here, because the PictureBox
         ' keeps drawing from it. Only the Graphics object and the pens are released.
+        EGCanvas.Image?.Dispose()
         EGCanvas.Image = bmp
         g.Dispose()
         p.Dispose()
@@ -222,7 +223,7 @@ Partial Public Class Form2
 
         ' The whole EQ panel is rebuilt because the set of knobs depends on the type. A new
         ' ComboBox replaces the one that raised this event.
-        AWMEditPanel6.Controls.Clear()
+        AWMEditPanel6.Controls.ClearAndDispose()
         ElEQType(el) = New ComboBox
         ElEQType(el).Items.AddRange(New Object() {"2-band", "P.EQ", "Boost6", "Boost12", "Boost18", "Thru"})
         ' This reads the type stored just above by PutSysParamMem, so the rebuilt panel shows the
@@ -339,8 +340,9 @@ Partial Public Class Form2
     Private Sub DispAWMAll()
         ' The rows and the graph are cleared before the early exit, so a part that is unset or not
         ' AWM shows an empty editor.
-        AWMEditPanel1.Controls.Clear()
+        AWMEditPanel1.Controls.ClearAndDispose()
 
+        EGCanvas.Image?.Dispose()
         EGCanvas.Image = Nothing
 
         Dim adr As Integer

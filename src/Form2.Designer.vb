@@ -133,10 +133,10 @@ Partial Class Form2
     End Sub
 
     Private Sub DispArpeggio()
-        ArpPanel1.Controls.Clear()
-        ArpPanel2.Controls.Clear()
-        ArpPanel3.Controls.Clear()
-        ArpPanel4.Controls.Clear()
+        ArpPanel1.Controls.ClearAndDispose()
+        ArpPanel2.Controls.ClearAndDispose()
+        ArpPanel3.Controls.ClearAndDispose()
+        ArpPanel4.Controls.ClearAndDispose()
 
         Dim ArpCno As Integer
         Dim ArpPno As Integer

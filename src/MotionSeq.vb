@@ -52,11 +52,11 @@ Public Class MotionSeq
         Sysex1(0) = &HF0 : Sysex1(1) = &H43 : Sysex1(2) = &H0 : Sysex1(3) = &H7F : Sysex1(4) = &H1C
         ' This 11-byte header is searched for in the dump. Bytes 8 to 10 carry the block address.
         Sysex1(5) = &HFF : Sysex1(6) = &HFF : Sysex1(7) = ProductId : Sysex1(8) = &H30 : Sysex1(9) = &H48 : Sysex1(10) = &H0
-        MSPanel.Controls.Clear()
-        MSActivePanel.Controls.Clear()
-        MSMasterPanel.Controls.Clear()
-        MSSelectPanel.Controls.Clear()
-        SKMSPanel.Controls.Clear()
+        MSPanel.Controls.ClearAndDispose()
+        MSActivePanel.Controls.ClearAndDispose()
+        MSMasterPanel.Controls.ClearAndDispose()
+        MSSelectPanel.Controls.ClearAndDispose()
+        SKMSPanel.Controls.ClearAndDispose()
 
         DispTree()
 

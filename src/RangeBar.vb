@@ -242,6 +242,18 @@ Public Class RangeBar
 
     Public Event Value1Changed(ByVal sender As Object, ByVal e As System.EventArgs)
     Public Event Value2Changed(ByVal sender As Object, ByVal e As System.EventArgs)
+
+    ''' <summary>The drawing bitmap, its graphics and pens go with the bar.</summary>
+    Protected Overrides Sub Dispose(disposing As Boolean)
+        MyBase.Dispose(disposing)
+        If disposing Then
+            g.Dispose()
+            Canvas.Dispose()
+            pen.Dispose()
+            penback.Dispose()
+            penline.Dispose()
+        End If
+    End Sub
 End Class
 
 Public Class RangeBarEventArgs

@@ -93,8 +93,8 @@ CAExit:
     Private Sub DispTree()
 
         SuperKnobTreeView.Nodes.Clear()
-        SKValuePanel1.Controls.Clear()
-        SKValuePanel2.Controls.Clear()
+        SKValuePanel1.Controls.ClearAndDispose()
+        SKValuePanel2.Controls.ClearAndDispose()
 
         Dim GSKAP(116) As String
         GSKAP(0) = "Off"

@@ -183,6 +183,19 @@ Public Class CustomKnob
     End Sub
 
     Public Event ValueChanged(sender As Object, e As EventArgs)
+
+    ''' <summary>The drawing bitmap, its graphics, pens and brush go with the knob.</summary>
+    Protected Overrides Sub Dispose(disposing As Boolean)
+        MyBase.Dispose(disposing)
+        If disposing Then
+            g.Dispose()
+            Canvas.Dispose()
+            pen.Dispose()
+            penback.Dispose()
+            pencircle.Dispose()
+            brushback.Dispose()
+        End If
+    End Sub
 End Class
 Public Class CustomKnobEventArgs
     Inherits EventArgs
@@ -250,3 +263,18 @@ Public Class ELabel
     End Sub
 
 End Class
+
+''' <summary>
+''' Empties a panel that is built anew and disposes what it held, with the controls' window handles
+''' and handlers; Controls.Clear() alone only detaches them.
+''' </summary>
+Public Module ControlCollectionDisposal
+    <Runtime.CompilerServices.Extension>
+    Public Sub ClearAndDispose(controls As Control.ControlCollection)
+        Dim removed() As Control = controls.Cast(Of Control).ToArray()
+        controls.Clear()
+        For Each c As Control In removed
+            c.Dispose()
+        Next
+    End Sub
+End Module
