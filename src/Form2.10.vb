@@ -45,6 +45,7 @@ Partial Public Class Form2
             ' A negative ByteSearch result means the header is absent. The grid then shows only
             ' the control numbers.
             If top1 < 0 Then
+                Me.CTable.ResumeLayout()
                 MsgBox("Data Not Found")
                 Exit Sub
             End If
@@ -53,6 +54,7 @@ Partial Public Class Form2
             SearchP(9) = CByte(PartNo)
             top1 = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, SearchP, 11, 0)
             If top1 < 0 Then
+                Me.CTable.ResumeLayout()
                 MsgBox("Data Not Found")
                 Exit Sub
             End If
@@ -300,6 +302,7 @@ Partial Public Class Form2
             top2 = f1.ByteSearch(f1.DumpC, f1.RecvLenC, SearchEG, 11, 0)
             ' If this block is missing, rows 0 to 12 stay built and rows 13 to 15 remain empty.
             If top2 < 0 Then
+                Me.CTable.ResumeLayout()
                 MsgBox("Data Not Found")
                 Exit Sub
             End If
@@ -308,6 +311,7 @@ Partial Public Class Form2
             SearchEG(9) = CByte(16 + PartNo)
             top2 = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, SearchEG, 11, 0)
             If top2 < 0 Then
+                Me.CTable.ResumeLayout()
                 MsgBox("Data Not Found")
                 Exit Sub
             End If
@@ -680,6 +684,7 @@ Partial Public Class Form2
                 SearchP(10) = &H0
                 topEl = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, SearchP, 11, 0)
                 If topEl < 0 Then
+                    Me.CTable.ResumeLayout()
                     MsgBox("Data Not Found")
                     Exit Sub
                 End If
@@ -712,6 +717,7 @@ Partial Public Class Form2
                 SearchP(10) = &H0
                 topEl = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, SearchP, 11, 0)
                 If topEl < 0 Then
+                    Me.CTable.ResumeLayout()
                     MsgBox("Data Not Found")
                     Exit Sub
                 End If
@@ -739,6 +745,7 @@ Partial Public Class Form2
                 SearchP(10) = &H0
                 topEl = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, SearchP, 11, 0)
                 If topEl < 0 Then
+                    Me.CTable.ResumeLayout()
                     MsgBox("Data Not Found")
                     Exit Sub
                 End If
@@ -767,6 +774,7 @@ Partial Public Class Form2
                 SearchP(10) = &H0
                 topEl = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, SearchP, 11, 0)
                 If topEl < 0 Then
+                    Me.CTable.ResumeLayout()
                     MsgBox("Data Not Found")
                     Exit Sub
                 End If

@@ -17,12 +17,15 @@ Partial Public Class Form2
         Else
             par = 4
         End If
+        Dim t1, p1 As Integer
         For Each row As Array In f1.EffectParam
             If (Integer.Parse(row(par)) = Type) And (row(8) = "Type") Then
-                Dim t1 As Integer = Integer.Parse(row(0))
-                Dim p1 As Integer = Integer.Parse(row(1))
+                t1 = Integer.Parse(row(0))
+                p1 = Integer.Parse(row(1))
             End If
-            If (Integer.Parse(row(par)) = Type) And (row(8) = "Preset") Then
+        Next
+        For Each row As Array In f1.EffectParam
+            If (Integer.Parse(row(0)) = t1 And Integer.Parse(row(1)) = p1) And (row(8) = "Preset") Then
                 c.Items.Add(row(10))
             End If
         Next

@@ -19,14 +19,16 @@ Partial Public Class Form2
             column = 5
         End If
 
+        Dim tidx, tmsb As Integer
         For Each arr As Array In f1.EffectParam
 
             If Integer.Parse(arr(column)) = tselected And arr(8) = "Type" Then
-                Dim tidx As Integer = Integer.Parse(arr(0))
-                Dim tmsb As Integer = Integer.Parse(arr(1))
+                tidx = Integer.Parse(arr(0))
+                tmsb = Integer.Parse(arr(1))
             End If
-
-            If Integer.Parse(arr(column)) = tselected And arr(8) = "Preset" Then
+        Next
+        For Each arr As Array In f1.EffectParam
+            If Integer.Parse(arr(0)) = tidx And Integer.Parse(arr(1)) = tmsb And arr(8) = "Preset" Then
                 InsBPreset.Items.Add(arr(10))
             End If
 
@@ -266,12 +268,15 @@ Partial Public Class Form2
 
         Dim RevPreset As ComboBox = RevPanel.GetControlFromPosition(2, 0)
         RevPreset.Items.Clear()
+        Dim tidx, tmsb As Integer
         For Each arr As Array In f1.EffectParam
             If Integer.Parse(arr(2)) = tselected And arr(8) = "Type" Then
-                Dim tidx As Integer = Integer.Parse(arr(0))
-                Dim tmsb As Integer = Integer.Parse(arr(1))
+                tidx = Integer.Parse(arr(0))
+                tmsb = Integer.Parse(arr(1))
             End If
-            If Integer.Parse(arr(2)) = tselected And arr(8) = "Preset" Then
+        Next
+        For Each arr As Array In f1.EffectParam
+            If Integer.Parse(arr(0)) = tidx And Integer.Parse(arr(1)) = tmsb And arr(8) = "Preset" Then
                 RevPreset.Items.Add(arr(10))
             End If
         Next

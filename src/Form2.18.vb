@@ -162,7 +162,9 @@ Partial Public Class Form2
                 VarType = Int32.Parse(Param(0))
                 VarPreset = Int32.Parse(Param(1))
             End If
-            If Int32.Parse(Param(3)) = varTypeIndex And Param(8) = "Preset" Then
+        Next
+        For Each Param As Array In f1.EffectParam
+            If Int32.Parse(Param(0)) = VarType And Int32.Parse(Param(1)) = VarPreset And Param(8) = "Preset" Then
                 varTypeList.Items.Add(Param(10))
             End If
         Next

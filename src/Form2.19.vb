@@ -145,7 +145,9 @@ Partial Public Class Form2
                 tp = Integer.Parse(row(0))
                 pr = Integer.Parse(row(1))
             End If
-            If (Integer.Parse(row(7)) = Ind) And (row(8) = "Preset") Then
+        Next
+        For Each row As Array In f1.EffectParam
+            If (Integer.Parse(row(0)) = tp And Integer.Parse(row(1)) = pr) And (row(8) = "Preset") Then
                 ctrpr.Items.Add(row(10))
             End If
         Next
