@@ -73,6 +73,7 @@ Partial Public Class Form2
         ' connect and 28 and 29 for tuning.
         off += 11
         'drumkey on/off
+        RemoveHandler DrumKeySw.CheckedChanged, AddressOf DrumKeySw_CheckedChanged
         DrumKeySw.CheckState = f1.DumpP(PartNo)(off)
         AddHandler DrumKeySw.CheckedChanged, AddressOf DrumKeySw_CheckedChanged
 
@@ -98,21 +99,21 @@ Partial Public Class Form2
         DrumKeyNamePanel.Controls.Add(l1, 2, 0)
         Dim l2 As New Label()
         ' The waveform number counts from 1 and the Waveform rows count from 0, so number 133
-        ' reads row 132. Number 0 would index row -1.
-        l2.Text = f1.Waveform(DrumWFNumber - 1)(2)
+        ' reads row 132. Number 0, no waveform, leaves the names empty.
+        If DrumWFNumber > 0 Then l2.Text = f1.Waveform(DrumWFNumber - 1)(2)
         l2.TextAlign = ContentAlignment.MiddleCenter
         l2.BorderStyle = BorderStyle.Fixed3D
         DrumKeyNamePanel.Controls.Add(l2, 3, 0)
 
         Dim l4 As New Label()
-        l4.Text = f1.Waveform(DrumWFNumber - 1)(3)
+        If DrumWFNumber > 0 Then l4.Text = f1.Waveform(DrumWFNumber - 1)(3)
         l4.TextAlign = ContentAlignment.MiddleCenter
         l4.BorderStyle = BorderStyle.Fixed3D
         DrumKeyNamePanel.Controls.Add(l4, 4, 0)
         Dim b1 As New Button()
         b1.ForeColor = Color.White
         b1.BackColor = Color.FromArgb(82, 144, 139)
-        b1.Text = f1.Waveform(DrumWFNumber - 1)(1)
+        If DrumWFNumber > 0 Then b1.Text = f1.Waveform(DrumWFNumber - 1)(1)
         b1.Width = 180
         DrumKeyNamePanel.Controls.Add(b1, 5, 0)
         AddHandler b1.Click, AddressOf DrumKeyName_Click
@@ -329,7 +330,7 @@ Partial Public Class Form2
     ''' CheckState is sent as the byte, so Unchecked is 0 and Checked is 1. Low address 0 matches
     ''' the byte read at off.
     ''' </summary>
-    Private Sub DrumKeySw_CheckedChanged(sender As CheckBox, e As EventArgs)
+    Private Sub DrumKeySw_CheckedChanged(sender As Object, e As EventArgs)
         Dim SysParam(2) As Byte
         If PartType = "Drum" Then
             SysParam(0) = sender.CheckState

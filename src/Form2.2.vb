@@ -111,6 +111,11 @@ Partial Public Class Form2
                 FMFreq(i) = New Label()
                 FMFreq(i).TextAlign = ContentAlignment.MiddleCenter
                 FMFreq(i).BorderStyle = BorderStyle.Fixed3D
+                If FMFreqMode(i).SelectedIndex = 1 Then   'Fixed
+                    FMFreq(i).Text = (0.0067169 * 2.0 ^ (FMCoarse(i).Value + FMFine(i).Value / 128)).ToString("F3")
+                Else
+                    FMFreq(i).Text = "R" + (FMCoarse(i).Value + FMFine(i).Value / 100).ToString()
+                End If
                 FMEditPanel1.Controls.Add(FMFreq(i), 5, i)
 
                 '7 Detune

@@ -181,6 +181,7 @@ Partial Public Class Form2
         AddHandler LFO2Phase.SelectedIndexChanged, AddressOf LFO2Phase_SelectedIndexchanged
 
         'LFO2 Ex On
+        RemoveHandler IsExLFO2On.CheckedChanged, AddressOf IsExLFO2On_CheckedChanged
         IsExLFO2On.CheckState = f1.DumpP(PartNo)(Offset + 82)
         AddHandler IsExLFO2On.CheckedChanged, AddressOf IsExLFO2On_CheckedChanged
 
@@ -317,7 +318,7 @@ Partial Public Class Form2
         f1.PutSysParamMem(PartNo, &H49, 16 * Idx + PartNo, 34, PutData, 1)
     End Sub
 
-    Private Sub IsExLFO2On_CheckedChanged(sender As CheckBox, e As EventArgs)
+    Private Sub IsExLFO2On_CheckedChanged(sender As Object, e As EventArgs)
         Dim PutData(2) As Byte
 
         ' The CheckState enum gives 0 for unchecked, 1 for checked and 2 for indeterminate.

@@ -226,6 +226,8 @@ Partial Public Class Form2
     Private Sub DispSelectedPage()
         ' The tab is saved so the next window opens on the same page.
         f1.lastTab = SelectedTab.SelectedIndex
+        ' The key lit for the drum part before is turned off, so at most one key stays lit.
+        kbd.OffDisp(lastDrumKey)
         If PartType = "Drum" Then
             ' Every page display resets the drum key to note 38 and lights it.
             lastDrumKey = 38

@@ -289,6 +289,7 @@ Partial Public Class Form2
         j = j + 11
         ' The stored byte is cast to CheckState: 0 is Unchecked, 1 is Checked and 2 is
         ' Indeterminate.
+        RemoveHandler IsElLFOExOn.CheckedChanged, AddressOf IsElLFOExOn_CheckedChanged
         IsElLFOExOn.CheckState = f1.DumpP(PartNo)(j + 31)
         AddHandler IsElLFOExOn.CheckedChanged, AddressOf IsElLFOExOn_CheckedChanged
         ' The extended speed is two 7-bit bytes, up to 3*128+31 = 415 at the top of the knob

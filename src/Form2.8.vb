@@ -109,7 +109,7 @@ Partial Public Class Form2
         f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 61, sd, 1)
     End Sub
 
-    Private Sub IsElLFOExOn_CheckedChanged(ByVal sender As CheckBox, ByVal e As EventArgs)
+    Private Sub IsElLFOExOn_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
         Dim el As Integer
         For el = 0 To 7
             If ElSelect(el).Checked Then Exit For
@@ -406,7 +406,7 @@ Partial Public Class Form2
 
 
             ' The waveform number is a 14-bit value, high × 128 + low. It is 1-based, so rows of
-            ' f1.Waveform are looked up at wfno − 1, and a stored 0 gives index −1.
+            ' f1.Waveform are looked up at wfno − 1; a stored 0, no waveform, leaves the names empty.
             Dim wfno As Integer = f1.DumpP(PartNo)(adr + 3) * 128 + f1.DumpP(PartNo)(adr + 4)
             ' D4 pads to four digits: 37 shows as "0037".
             ElWFNo(el).Text = wfno.ToString("D4")
@@ -417,13 +417,13 @@ Partial Public Class Form2
             ElCat(el).BorderStyle = BorderStyle.Fixed3D
             ' Columns 2, 3 and 1 of the waveform row feed the category, subcategory and name
             ' cells.
-            ElCat(el).Text = f1.Waveform(wfno - 1)(2)
+            If wfno > 0 Then ElCat(el).Text = f1.Waveform(wfno - 1)(2)
             AWMEditPanel1.Controls.Add(ElCat(el), 6, el)
             '------------------------------------------------サブカテゴリー検索------------------------------------------------------------------------------
             ElSubCat(el) = New Label
             ElSubCat(el).TextAlign = ContentAlignment.MiddleCenter
             ElSubCat(el).BorderStyle = BorderStyle.Fixed3D
-            ElSubCat(el).Text = f1.Waveform(wfno - 1)(3)
+            If wfno > 0 Then ElSubCat(el).Text = f1.Waveform(wfno - 1)(3)
             AWMEditPanel1.Controls.Add(ElSubCat(el), 7, el)
 
             '------------------------------------------------波形名検索------------------------------------------------------------------------------
@@ -431,7 +431,7 @@ Partial Public Class Form2
             ElName(el).ForeColor = Color.White
             ElName(el).BackColor = Color.FromArgb(82, 144, 139)
             ElName(el).Width = 150
-            ElName(el).Text = f1.Waveform(wfno - 1)(1)
+            If wfno > 0 Then ElName(el).Text = f1.Waveform(wfno - 1)(1)
             AWMEditPanel1.Controls.Add(ElName(el), 8, el)
             AddHandler ElName(el).Click, AddressOf ElName_Click
 
