@@ -609,7 +609,11 @@ Public Class Form1
         pMIDI1Out = MIDIOut_Open(PortSelect.Text)
         If pMIDI1Out = 0 Then Exit Sub
         pMIDI1In = MIDIIn_Open(PortSelect.Text)
-        If pMIDI1In = 0 Then Exit Sub
+        If pMIDI1In = 0 Then
+            ' The output opened above is closed again, so a retry does not leave it open.
+            MIDIOut_Close(pMIDI1Out)
+            Exit Sub
+        End If
         ' The port name decides ProductId, and therefore which performance list file is read.
         If PortSelect.Text.IndexOf("MONTAGE", StringComparison.OrdinalIgnoreCase) >= 0 Then
             Online = 1
@@ -1912,6 +1916,8 @@ CONT:
                         p = ByteSearch(DumpP(i), RecvLenP(i), MidiHead, 11, 0)
                         If p < 0 Then
                             MsgBox("Not Found")
+                            ' Without the block the arpeggio controls keep what they show.
+                            GoTo noarp
                         End If
 
                         p += 11
@@ -1932,7 +1938,7 @@ CONT:
                         ' indexes for its three items.
                         arpHold(i).SelectedIndex = DumpP(i)(p + 7)
                         arpHold(i).Visible = True
-
+noarp:
                         pedit(i).Visible = True
                         psave(i).Visible = True
 

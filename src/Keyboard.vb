@@ -452,8 +452,10 @@ Public Class Keyboard
                 End Select
             End If
             ' Panel x = 0 is note 24. For example, xPos 130 gives octave 1 and offset 18, so the
-            ' note is 37 in the upper band and 38 below it.
+            ' note is 37 in the upper band and 38 below it. Past the right edge it stays at the last
+            ' key, 108.
             note = note + 24
+            If note > 108 Then note = 108
             TB1.Text = i.ToString + " " + note.ToString
             ' keyOff for the old note is raised before keyOn for the new one, so a listener never
             ' sees two drag notes held at once. Moves within one key raise nothing.
@@ -461,8 +463,8 @@ Public Class Keyboard
                 Dim argsOff As New keyOnOffEventargs(lastNote, 0)
                 RaiseEvent keyOff(Me, argsOff)
                 ' Drag velocity scales over 48 pixels, not the 40 used on click. y = 24 gives 63,
-                ' and the value is capped at 127.
-                Dim argsOn As New keyOnOffEventargs(note, Math.Min(127, Int(((yPos * 127 / 48)))))
+                ' and the value is kept within 0 to 127, also above the top edge.
+                Dim argsOn As New keyOnOffEventargs(note, Math.Max(0, Math.Min(127, Int(((yPos * 127 / 48))))))
                 RaiseEvent keyOn(Me, argsOn)
                 lastNote = note
             End If

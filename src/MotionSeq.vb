@@ -67,6 +67,7 @@ Public Class MotionSeq
         ADD0 = f1.ByteSearch(f1.DumpC, RecvLenC, Sysex1, 11)
         If (ADD0 = -1) Then
             MsgBox("MS data Not found")
+            Silent = False
             Exit Sub
         End If
         ' The block's data starts right after the 11-byte header.
@@ -85,6 +86,7 @@ Public Class MotionSeq
         ADD0 = f1.ByteSearch(f1.DumpC, RecvLenC, Sysex1, 11)
         If (ADD0 = -1) Then
             MsgBox("MS data Not found")
+            Silent = False
             Exit Sub
         End If
         SA = ADD0 + 11
@@ -133,6 +135,7 @@ Public Class MotionSeq
                 ADD0 = f1.ByteSearch(f1.DumpC, RecvLenC, Sysex1, 11)
                 If (ADD0 = -1) Then
                     MsgBox("MS data Not found")
+                    Silent = False
                     Exit Sub
                 End If
                 SA = ADD0 + 11
@@ -144,6 +147,7 @@ Public Class MotionSeq
                 ADD0 = f1.ByteSearch(f1.DumpP(Row - 1), RecvLenP(Row - 1), Sysex1, 11)
                 If (ADD0 = -1) Then
                     MsgBox("MS data Not found")
+                    Silent = False
                     Exit Sub
                 End If
                 SA = ADD0 + 11
@@ -169,6 +173,7 @@ Public Class MotionSeq
                     ADD0 = f1.ByteSearch(f1.DumpC, RecvLenC, Sysex1, 11)
                     If (ADD0 = -1) Then
                         MsgBox("MS data Not found")
+                        Silent = False
                         Exit Sub
                     End If
                     SA = ADD0 + 11
@@ -178,6 +183,7 @@ Public Class MotionSeq
                     ADD0 = f1.ByteSearch(f1.DumpP(Row - 1), RecvLenP(Row - 1), Sysex1, 11)
                     If (ADD0 = -1) Then
                         MsgBox("MS data Not found")
+                        Silent = False
                         Exit Sub
                     End If
                     SA = ADD0 + 11

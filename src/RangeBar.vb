@@ -41,12 +41,12 @@ Public Class RangeBar
             ValueLabel1.Text = v2tf(_value1, _arg)
             g.Clear(BackColor)
             g.DrawLine(penline, 0, CSng(Height / 3), Width - 4, CSng(Height / 3))
-            ' Maps a value to an x pixel as value*(Width-4)/(max-min). With Width 204, min 0 and
-            ' max 100, a value of 50 lands at x 100. A max equal to min divides by zero. Ticks 5
+            ' Maps a value to an x pixel as (value-min)*(Width-4)/(max-min). With Width 204, min 0
+            ' and max 100, a value of 50 lands at x 100. A max equal to min divides by zero. Ticks 5
             ' pixels deep mark each handle.
-            g.DrawLine(pen, CSng(0 + Value1 * (Width - 4) / (max - min)), CSng(Height / 3), CSng(0 + Value2 * (Width - 4) / (max - min)), CSng(Height / 3))
-            g.DrawLine(pen, CSng(0 + Value1 * (Width - 4) / (max - min)), CSng(Height / 3), CSng(0 + Value1 * (Width - 4) / (max - min)), CSng(Height / 3 + 5))
-            g.DrawLine(pen, CSng(0 + Value2 * (Width - 4) / (max - min)), CSng(Height / 3), CSng(0 + Value2 * (Width - 4) / (max - min)), CSng(Height / 3 + 5))
+            g.DrawLine(pen, CSng((Value1 - min) * (Width - 4) / (max - min)), CSng(Height / 3), CSng((Value2 - min) * (Width - 4) / (max - min)), CSng(Height / 3))
+            g.DrawLine(pen, CSng((Value1 - min) * (Width - 4) / (max - min)), CSng(Height / 3), CSng((Value1 - min) * (Width - 4) / (max - min)), CSng(Height / 3 + 5))
+            g.DrawLine(pen, CSng((Value2 - min) * (Width - 4) / (max - min)), CSng(Height / 3), CSng((Value2 - min) * (Width - 4) / (max - min)), CSng(Height / 3 + 5))
             Image = Canvas
         End Set
     End Property
@@ -68,9 +68,9 @@ Public Class RangeBar
             ValueLabel2.Text = v2tf(_value2, _arg)
             g.Clear(BackColor)
             g.DrawLine(penline, 0, CSng(Height / 3), Width - 2, CSng(Height / 3))
-            g.DrawLine(pen, CSng(0 + Value1 * (Width - 4) / (max - min)), CSng(Height / 3), CSng(0 + Value2 * (Width - 4) / (max - min)), CSng(Height / 3))
-            g.DrawLine(pen, CSng(0 + Value1 * (Width - 4) / (max - min)), CSng(Height / 3), CSng(0 + Value1 * (Width - 4) / (max - min)), CSng(Height / 3 + 5))
-            g.DrawLine(pen, CSng(0 + Value2 * (Width - 4) / (max - min)), CSng(Height / 3), CSng(0 + Value2 * (Width - 4) / (max - min)), CSng(Height / 3 + 5))
+            g.DrawLine(pen, CSng((Value1 - min) * (Width - 4) / (max - min)), CSng(Height / 3), CSng((Value2 - min) * (Width - 4) / (max - min)), CSng(Height / 3))
+            g.DrawLine(pen, CSng((Value1 - min) * (Width - 4) / (max - min)), CSng(Height / 3), CSng((Value1 - min) * (Width - 4) / (max - min)), CSng(Height / 3 + 5))
+            g.DrawLine(pen, CSng((Value2 - min) * (Width - 4) / (max - min)), CSng(Height / 3), CSng((Value2 - min) * (Width - 4) / (max - min)), CSng(Height / 3 + 5))
             Image = Canvas
         End Set
     End Property
@@ -169,8 +169,9 @@ Public Class RangeBar
         AddHandler ValueLabel2.MouseMove, AddressOf Me_MouseMove
 
         ' These setters write the labels and draw on g, so they must follow the creation of both.
-        Value1 = min
+        ' Value2 comes first, so Value1 is not clamped to a Value2 still at 0.
         Value2 = max
+        Value1 = min
 
     End Sub
     Private Sub Me_Mousedown(sender As Object, e As EventArgs)
@@ -178,16 +179,18 @@ Public Class RangeBar
         ' labels, whose own coordinates are offset from this control.
         Dim point_x As Integer = Me.PointToClient(MousePosition).X
         Dim point_y As Integer = Me.PointToClient(MousePosition).Y
-        ' Picks the handle nearer the pointer in value units. A tie, including both handles on one
-        ' value, goes to handle 2. With Width 204 and max-min 100, x 102 maps to 51.
-        If (Math.Abs((point_x * (max - min)) / (Me.Width - 4) - Value1) < Math.Abs((point_x * (max - min)) / (Me.Width - 4) - Value2)) Then
+        ' Picks the handle nearer the pointer in value units. A tie goes to handle 2, but with both
+        ' handles on one value a pointer left of it takes handle 1, so the range can widen either
+        ' way. With Width 204, min 0 and max-min 100, x 102 maps to 51.
+        If (Math.Abs(min + (point_x * (max - min)) / (Me.Width - 4) - Value1) < Math.Abs(min + (point_x * (max - min)) / (Me.Width - 4) - Value2)) OrElse
+            (Value1 = Value2 AndAlso min + (point_x * (max - min)) / (Me.Width - 4) < Value1) Then
             target = 1
             ' The Double result is rounded when it becomes an Integer, and the setter then clamps
             ' it.
-            Value1 = (point_x * (max - min)) / (Me.Width - 4)
+            Value1 = min + (point_x * (max - min)) / (Me.Width - 4)
         Else
             target = 2
-            Value2 = (point_x * (max - min)) / (Me.Width - 4)
+            Value2 = min + (point_x * (max - min)) / (Me.Width - 4)
         End If
     End Sub
     Private Sub Me_MouseUp(sender As Object, e As EventArgs)
@@ -209,7 +212,7 @@ Public Class RangeBar
             Dim point_y As Integer = Me.PointToClient(MousePosition).Y
             Dim args As RangeBarEventArgs
             If target = 1 Then
-                Value1 = (point_x * (max - min)) / (Me.Width - 4)
+                Value1 = min + (point_x * (max - min)) / (Me.Width - 4)
                 If (Value1 > max) Then
                     Value1 = max
                 End If
@@ -223,7 +226,7 @@ Public Class RangeBar
                 args = New RangeBarEventArgs(Value1, Value2)
                 RaiseEvent Value1Changed(Me, args)
             Else
-                Value2 = (point_x * (max - min)) / (Me.Width - 4)
+                Value2 = min + (point_x * (max - min)) / (Me.Width - 4)
                 If (Value2 > max) Then
                     Value2 = max
                 End If

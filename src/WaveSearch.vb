@@ -62,13 +62,13 @@ Public Class WaveSearch
             End If
         Next
 
-        If PartType = "Drum" Then
+        If PartType = "Drum" And DrumWFNumber > 0 Then
             ' Waveform numbers are 1-based while Waveform rows are 0-based. Columns are 0 number,
-            ' 1 name, 2 category, 3 subcategory. A number of 0 indexes out of range.
+            ' 1 name, 2 category, 3 subcategory. Number 0, no waveform, leaves the boxes empty.
             Me.SelectedName.Text = f1.Waveform(DrumWFNumber - 1)(1)
             Me.SelectedCategory.Text = f1.Waveform(DrumWFNumber - 1)(2)
             Me.SelectedSubCategory.Text = f1.Waveform(DrumWFNumber - 1)(3)
-        Else
+        ElseIf PartType <> "Drum" And AWMWFNumber > 0 Then
             Me.SelectedName.Text = f1.Waveform(AWMWFNumber - 1)(1)
             Me.SelectedCategory.Text = f1.Waveform(AWMWFNumber - 1)(2)
             Me.SelectedSubCategory.Text = f1.Waveform(AWMWFNumber - 1)(3)

@@ -79,7 +79,37 @@ Public Class EditorTests
         Dim f1 = Connect()
         Check(f1, -1, 0, Function(f2) At(f2.VolumePanPanel, 0, 0), 90, "F0 43 10 7F 1C 02 30 4E 01 5A F7", &H30, &H4E, 1, 90)
         Check(f1, 0, 0, Function(f2) At(f2.VolumePanPanel, 0, 0), 91, "F0 43 10 7F 1C 02 31 00 24 5B F7", &H31, 0, 36, 91)
+        ' With both velocity limits on one value, a click left of it lowers the low limit.
+        ClearLog()
+        Edit(f1, 0, 0, Sub(f2)
+                           Dim bar = CType(At(f2.VolumePanPanel, 5, 0), RangeBar)
+                           bar.Value2 = 64
+                           bar.Value1 = 64
+                           Click(bar, 20)
+                       End Sub)
+        Assert.Equal({"F0 43 10 7F 1C 02 31 00 1C 1A F7"}, Sent())
         Release(f1)
+    End Sub
+
+    ''' <summary>Presses and releases the mouse on a range bar, x pixels from its left.</summary>
+    Private Shared Sub Click(bar As RangeBar, x As Integer)
+        Cursor.Position = bar.PointToScreen(New Point(x, 10))
+        Invoke(bar, "Me_Mousedown", bar, EventArgs.Empty)
+        Invoke(bar, "Me_MouseUp", bar, EventArgs.Empty)
+    End Sub
+
+    <Fact>
+    Public Sub RangeBarAboveZeroStartsAtItsMinimumAndMapsItsPixels()
+        Dim form As New Form, bar As New RangeBar(104, 28, 50, 150, Color.Red, Color.White, Color.Green, Nothing, Nothing)
+        form.Controls.Add(bar)
+        form.Show()
+        Application.DoEvents()
+        Assert.Equal({50, 150}, {bar.Value1, bar.Value2})
+        ' The low handle's tick stands at the left edge.
+        Assert.Equal(Color.Red.ToArgb(), CType(bar.Image, Bitmap).GetPixel(1, 12).ToArgb())
+        Click(bar, 40)
+        Assert.Equal(90, bar.Value1)
+        form.Dispose()
     End Sub
 
     <Fact>
@@ -87,7 +117,27 @@ Public Class EditorTests
         Dim f1 = Connect()
         Check(f1, -1, 1, Function(f2) Item(Of Control)(f2, "Polarity", 0), 1, "F0 43 10 7F 1C 02 30 51 07 01 F7", &H30, &H51, 7, 1)
         Check(f1, 1, 1, Function(f2) Item(Of Control)(f2, "Polarity", 14), 1, "F0 43 10 7F 1C 02 38 11 10 01 F7", &H38, &H11, 16, 1)
+        ' The grid built anew for another part disposes the controls it held.
+        Dim old As Control = Nothing
+        Edit(f1, 0, 1, Sub(f2)
+                           old = At(f2.CTable, 1, 0)
+                           f2.CBPartNo.SelectedItem = "2"
+                       End Sub)
+        Assert.True(old.IsDisposed)
+        ' Without its block the grid shows the message and still lays out the row numbers.
+        f1.DumpC(Block(f1, -1, &H30, &H51) - 2) = &H7F
+        Dim tops As Integer() = Nothing
+        Messages.Clear()
+        Edit(f1, -1, 1, Sub(f2) tops = {0, 15}.Select(Function(r) At(f2.CTable, 0, r).Top).ToArray())
+        Assert.Single(Messages)
+        Assert.True(tops(1) > tops(0))
         Release(f1)
+    End Sub
+
+    ''' <summary>An effect type for Variation and Master effect whose preset row names it only by category and type.</summary>
+    Private Shared Sub AddTypeC(f1 As Form1)
+        f1.EffectParam.Add(New String() {"0", "2", "-1", "2", "-1", "-1", "-1", "2", "Type", "-1", "Sample", "Sample Effect C", ""})
+        f1.EffectParam.Add(New String() {"0", "2", "-1", "-1", "-1", "-1", "-1", "-1", "Preset", "-1", "Sample Preset C1", "", ""})
     End Sub
 
     <Fact>
@@ -104,6 +154,17 @@ Public Class EditorTests
         Dim f1 = Connect()
         Check(f1, -1, 3, Function(f2) Item(Of Control)(f2, "RevNumUpDown", 1), 80, "F0 43 10 7F 1C 02 30 41 05 00 50 F7", &H30, &H41, 5, 0, 80)
         Check(f1, -1, 3, Function(f2) f2.IsVarOn, 0, "F0 43 10 7F 1C 02 30 42 47 00 F7", &H30, &H42, 71, 0)
+        ' Another reverb preset disposes the knobs it replaces; another variation type sends its ids.
+        AddTypeC(f1)
+        Dim old As Control = Nothing
+        ClearLog()
+        Edit(f1, -1, 3, Sub(f2)
+                            old = Item(Of Control)(f2, "RevNumUpDown", 0)
+                            CType(f2.RevPanel.GetControlFromPosition(2, 0), ComboBox).SelectedIndex = 1
+                            CType(f2.VarPanel.GetControlFromPosition(1, 0), ComboBox).SelectedIndex = 2
+                        End Sub)
+        Assert.True(old.IsDisposed)
+        Assert.Contains("F0 43 10 7F 1C 02 30 42 00 00 02 F7", Sent())
         Release(f1)
     End Sub
 
@@ -112,6 +173,10 @@ Public Class EditorTests
         Dim f1 = Connect()
         Check(f1, -1, 4, Function(f2) Item(Of Control)(f2, "MfxNumUpDown", 0), 64, "F0 43 10 7F 1C 02 30 46 03 00 40 F7", &H30, &H46, 3, 0, 64)
         Check(f1, -1, 4, Function(f2) At(f2.MEQPanel, 0, 0), 70, "F0 43 10 7F 1C 02 30 45 00 46 F7", &H30, &H45, 0, 70)
+        AddTypeC(f1)
+        ClearLog()
+        Edit(f1, -1, 4, Sub(f2) CType(f2.MfxPanel.GetControlFromPosition(1, 0), ComboBox).SelectedIndex = 2)
+        Assert.Contains("F0 43 10 7F 1C 02 30 46 00 00 02 F7", Sent())
         Release(f1)
     End Sub
 
@@ -120,6 +185,12 @@ Public Class EditorTests
         Dim f1 = Connect()
         Check(f1, 0, 5, Function(f2) At(f2.PartLFOPanel1, 3, 0), 30, "F0 43 10 7F 1C 02 31 40 02 1E F7", &H31, &H40, 2, 30)
         Check(f1, 1, 5, Function(f2) f2.IsExLFO2On, 1, "F0 43 10 7F 1C 02 48 01 52 01 F7", &H48, 1, 82, 1)
+        Dim old As Control = Nothing
+        Edit(f1, 0, 5, Sub(f2)
+                           old = At(f2.PartLFOPanel1, 3, 0)
+                           f2.CBPartNo.SelectedItem = "3"
+                       End Sub)
+        Assert.True(old.IsDisposed)
         Release(f1)
     End Sub
 
@@ -129,6 +200,15 @@ Public Class EditorTests
         Check(f1, 0, 6, Function(f2) Item(Of Control)(f2, "ElLevel", 1), 80, "F0 43 10 7F 1C 02 41 10 28 50 F7", &H41, &H10, 40, 80)
         Dim freq = f1.DumpP(0).Skip(Block(f1, 0, &H42, 0) + 55).Take(2).ToArray()
         Check(f1, 0, 6, Function(f2) At(f2.AWMEditPanel6, 2, 1), 70, "F0 43 10 7F 1C 02 42 00 39 46 F7", &H42, 0, 55, freq(0), freq(1), 70)
+        ' Choosing elements again leaves one handler on the extended LFO switch, and loading sends nothing.
+        ClearLog()
+        Edit(f1, 0, 6, Sub(f2)
+                           For Each el In {1, 2, 2}
+                               Item(Of RadioButton)(f2, "ElSelect", el).PerformClick()
+                           Next
+                           f2.IsElLFOExOn.Checked = True
+                       End Sub)
+        Assert.Equal({"F0 43 10 7F 1C 02 41 20 1F 01 F7"}, Sent().Where(Function(l) l.StartsWith("F0 43 10 7F 1C 02 41")))
         Release(f1)
     End Sub
 

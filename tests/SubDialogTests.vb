@@ -53,6 +53,15 @@ Public Class SubDialogTests
         Assert.Equal({"F0 43 10 7F 1C 02 52 0C 06 00 08 F7"}, Sent())
         Assert.Equal(8, f1.DumpP(2)(Block(f1, 2, &H52, &HC) + 7))
         Assert.Equal("Sample Hat 1", shown)
+
+        ' A key without a waveform (number 0) shows and opens the dialog with no name chosen.
+        f1.DumpP(2)(Block(f1, 2, &H52, &HD) + 7) = 0
+        EditorTests.Edit(f1, 2, 7, Sub(f2)
+                                       Invoke(f2, "kbd_keyOn", Nothing, New keyOnOffEventargs(37, 100))
+                                       OnDialog(Of WaveSearch)(Sub(w) shown = w.SelectedName.Text)
+                                       CType(f2.DrumKeyNamePanel.GetControlFromPosition(5, 0), Button).PerformClick()
+                                   End Sub)
+        Assert.Equal("", shown)
         Release(f1)
     End Sub
 
