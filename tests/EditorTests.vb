@@ -56,6 +56,16 @@ Public Class EditorTests
         Assert.Equal(value, shown)
     End Sub
 
+    ''' <summary>Whether the control found on part 1's page is disposed once the editor switches to the other part.</summary>
+    Private Shared Function DisposedOnSwitch(f1 As Form1, page As Integer, find As Func(Of Form2, Control), other As String) As Boolean
+        Dim old As Control = Nothing
+        Edit(f1, 0, page, Sub(f2)
+                              old = find(f2)
+                              f2.CBPartNo.SelectedItem = other
+                          End Sub)
+        Return old.IsDisposed
+    End Function
+
     <Fact>
     Public Sub EveryPageOpensForCommonAndEachPartType()
         Dim f1 = Connect()
@@ -118,12 +128,7 @@ Public Class EditorTests
         Check(f1, -1, 1, Function(f2) Item(Of Control)(f2, "Polarity", 0), 1, "F0 43 10 7F 1C 02 30 51 07 01 F7", &H30, &H51, 7, 1)
         Check(f1, 1, 1, Function(f2) Item(Of Control)(f2, "Polarity", 14), 1, "F0 43 10 7F 1C 02 38 11 10 01 F7", &H38, &H11, 16, 1)
         ' The grid built anew for another part disposes the controls it held.
-        Dim old As Control = Nothing
-        Edit(f1, 0, 1, Sub(f2)
-                           old = At(f2.CTable, 1, 0)
-                           f2.CBPartNo.SelectedItem = "2"
-                       End Sub)
-        Assert.True(old.IsDisposed)
+        Assert.True(DisposedOnSwitch(f1, 1, Function(f2) At(f2.CTable, 1, 0), "2"))
         ' Without its block the grid shows the message and still lays out the row numbers.
         f1.DumpC(Block(f1, -1, &H30, &H51) - 2) = &H7F
         Dim tops As Integer() = Nothing
@@ -185,12 +190,7 @@ Public Class EditorTests
         Dim f1 = Connect()
         Check(f1, 0, 5, Function(f2) At(f2.PartLFOPanel1, 3, 0), 30, "F0 43 10 7F 1C 02 31 40 02 1E F7", &H31, &H40, 2, 30)
         Check(f1, 1, 5, Function(f2) f2.IsExLFO2On, 1, "F0 43 10 7F 1C 02 48 01 52 01 F7", &H48, 1, 82, 1)
-        Dim old As Control = Nothing
-        Edit(f1, 0, 5, Sub(f2)
-                           old = At(f2.PartLFOPanel1, 3, 0)
-                           f2.CBPartNo.SelectedItem = "3"
-                       End Sub)
-        Assert.True(old.IsDisposed)
+        Assert.True(DisposedOnSwitch(f1, 5, Function(f2) At(f2.PartLFOPanel1, 3, 0), "3"))
         Release(f1)
     End Sub
 
