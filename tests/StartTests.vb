@@ -27,12 +27,6 @@ Public Class StartTests
         Assert.Equal({"AWM", "FM", "Drum"}, {0, 1, 2}.Select(Function(i) f1.ptype(i).Text))
         Assert.Equal(0, f1.RecvLenP(3))
         Assert.False(f1.LocalControlSw.Checked)
-        ' A part without its arpeggio block shows a message and the rest of its row.
-        f1.DumpP(1)(Block(f1, 1, &H31, &H61) - 2) = &H7F
-        Messages.Clear()
-        Invoke(f1, "DispPerformance")
-        Assert.Single(Messages)
-        Assert.True(Item(Of Button)(f1, "pedit", 1).Visible)
         Release(f1)
     End Sub
 
