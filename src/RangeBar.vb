@@ -179,18 +179,18 @@ Public Class RangeBar
         ' labels, whose own coordinates are offset from this control.
         Dim point_x As Integer = Me.PointToClient(MousePosition).X
         Dim point_y As Integer = Me.PointToClient(MousePosition).Y
-        ' Picks the handle nearer the pointer in value units. A tie goes to handle 2, but with both
-        ' handles on one value a pointer left of it takes handle 1, so the range can widen either
-        ' way. With Width 204, min 0 and max-min 100, x 102 maps to 51.
-        If (Math.Abs(min + (point_x * (max - min)) / (Me.Width - 4) - Value1) < Math.Abs(min + (point_x * (max - min)) / (Me.Width - 4) - Value2)) OrElse
-            (Value1 = Value2 AndAlso min + (point_x * (max - min)) / (Me.Width - 4) < Value1) Then
+        ' The pointer in value units. With Width 204, min 0 and max-min 100, x 102 maps to 51.
+        Dim point_v As Double = min + (point_x * (max - min)) / (Me.Width - 4)
+        ' Picks the handle nearer the pointer. A tie goes to handle 2, but with both handles on one
+        ' value a pointer left of it takes handle 1, so the range can widen either way.
+        If Math.Abs(point_v - Value1) < Math.Abs(point_v - Value2) OrElse (Value1 = Value2 AndAlso point_v < Value1) Then
             target = 1
             ' The Double result is rounded when it becomes an Integer, and the setter then clamps
             ' it.
-            Value1 = min + (point_x * (max - min)) / (Me.Width - 4)
+            Value1 = point_v
         Else
             target = 2
-            Value2 = min + (point_x * (max - min)) / (Me.Width - 4)
+            Value2 = point_v
         End If
     End Sub
     Private Sub Me_MouseUp(sender As Object, e As EventArgs)
