@@ -1,488 +1,311 @@
 Partial Class Form2
     Inherits System.Windows.Forms.Form
 
-    Private ArpSelect(7) As RadioButton
-    Private ArpN(7) As Label
-    Private ArpCat(7) As Label
-    Private ArpSubCat(7) As Label
-    Private ArpName(7) As Button
-    Private ArpVelocityRate(7) As CustomKnob
-    Private ArpGateTimeRate(7) As CustomKnob
-    Public ArpNo(7) As Integer
-    Private FMEGSelect(3) As RadioButton
-    Private FMOpSelect(7) As RadioButton
-    Private FMFreqMode(7) As ComboBox
-    Private FMCoarse(7) As CustomKnob
-    Private FMFine(7) As CustomKnob
-    Private FMFreq(7) As Label
-    Private FMFreqency(7) As Label
-    Private FMDetune(7) As CustomKnob
-    Private FMPKFSens(7) As CustomKnob
-    Private FMOpLevel(7) As CustomKnob
-    Private FMSpectral(7) As ComboBox
-    Private FMSkirt(7) As CustomKnob
-    Private FMOscResonance(7) As CustomKnob
-    Private FMOscKeyOnReset(7) As ComboBox
-    Private FMPVSens(7) As CustomKnob
-    Private FMOpPEGAttackTime(7) As CustomKnob
-    Private FMOpPEGDecayTime(7) As CustomKnob
-    Private FMOpPEGInitialLevel(7) As CustomKnob
-    Private FMOpPEGAttackLevel(7) As CustomKnob
-    Private FMAEGAttackTime(7) As CustomKnob
-    Private FMAEGHoldTime(7) As CustomKnob
-    Private FMAEGDecay1Time(7) As CustomKnob
-    Private FMAEGDecay2Time(7) As CustomKnob
-    Private FMAEGReleaseTime(7) As CustomKnob
-    Private FMAEGAttackLevel(7) As CustomKnob
-    Private FMAEGDecay1Level(7) As CustomKnob
-    Private FMAEGDecay2Level(7) As CustomKnob
-    Private FMAEGReleaseLevel(7) As CustomKnob
-    Private XA(7) As ComboBox
-    Private ElGroup(7) As ComboBox
-    Private ElWFNo(7) As Label
-    Private ElCat(7) As Label
-    Private ElSubCat(7) As Label
-    Private ElName(7) As Button
-    Private VLimit(7) As RangeBar
-    Private NLimit(7) As RangeBar
-    Private ElConnectFx(7) As ComboBox
-    Private ElLevel(7) As CustomKnob
-    Private ElCoarse(7) As CustomKnob
-    Private ElFine(7) As CustomKnob
-    Private ElSw(7) As CheckBox
-    Private ElSelect(7) As RadioButton
-    Private EGSelect(2) As RadioButton
-    Private PEGHoldTime(7) As CustomKnob
-    Private PEGAttackTime(7) As CustomKnob
-    Private PEGDecay1Time(7) As CustomKnob
-    Private PEGDecay2Time(7) As CustomKnob
-    Private PEGReleaseTime(7) As CustomKnob
-    Private PEGHoldLevel(7) As CustomKnob
-    Private PEGAttackLevel(7) As CustomKnob
-    Private PEGDecay1Level(7) As CustomKnob
-    Private PEGDecay2Level(7) As CustomKnob
-    Private PEGReleaseLevel(7) As CustomKnob
-    Private PEGDepth(7) As CustomKnob
-    Private FEGHoldTime(7) As CustomKnob
-    Private FEGAttackTime(7) As CustomKnob
-    Private FEGDecay1Time(7) As CustomKnob
-    Private FEGDecay2Time(7) As CustomKnob
-    Private FEGReleaseTime(7) As CustomKnob
-    Private FEGHoldLevel(7) As CustomKnob
-    Private FEGAttackLevel(7) As CustomKnob
-    Private FEGDecay1Level(7) As CustomKnob
-    Private FEGDecay2Level(7) As CustomKnob
-    Private FEGReleaseLevel(7) As CustomKnob
-    Private FEGDepth(7) As CustomKnob
-    Private FType(7) As ComboBox
-    Private Cutoff(7) As CustomKnob
-    Private CutoffVSens(7) As CustomKnob
-    Private HPFCutoff(7) As CustomKnob
-    Private Distance(7) As CustomKnob
-    Private Resonance(7) As CustomKnob
-    Private ResoVSens(7) As CustomKnob
-    Private FGain(7) As CustomKnob
-    Private AEGAttackTime(7) As CustomKnob
-    Private AEGDecay1Time(7) As CustomKnob
-    Private AEGDecay2Time(7) As CustomKnob
-    Private AEGReleaseTime(7) As CustomKnob
-    Private AEGInitialLevel(7) As CustomKnob
-    Private AEGAttackLevel(7) As CustomKnob
-    Private AEGDecay1Level(7) As CustomKnob
-    Private AEGDecay2Level(7) As CustomKnob
-    Private ElLFOWave(7) As ComboBox
-    Private ElLFOSpeed(7) As CustomKnob
-    Private ElLFOExSpeed(7) As CustomKnob
-    Private ElLFODelayTime(7) As CustomKnob
-    Private ElLFOFadeIn(7) As CustomKnob
-    Private ElLFOKeyOnReset(7) As ComboBox
-    Private ElLFOPMD(7) As CustomKnob
-    Private ElLFOFMD(7) As CustomKnob
-    Private ElLFOAMD(7) As CustomKnob
-    Private ElEQType(7) As ComboBox
-    Private ElEQQ(7) As CustomKnob
-    Private ElEQ1Freq(7) As CustomKnob
-    Private ElEQ1Gain(7) As CustomKnob
-    Private ElEQ2Freq(7) As CustomKnob
-    Private ElEQ2Gain(7) As CustomKnob
-    Private LFOPhaseOffset(7) As ComboBox
-    Private LFODest1DepthRatio(7) As CustomKnob
-    Private LFODest2DepthRatio(7) As CustomKnob
-    Private LFODest3DepthRatio(7) As CustomKnob
-    Private OpLFO2PMD(7) As CustomKnob
-    Private OpLFO2AMD(7) As CustomKnob
-    Private Cno(15) As ELabel
-    Private Source(15) As EComboBox
-    Private lastSource(15) As Integer
-    Private Destination(15) As EComboBox
-    Private lastDestination(15) As Integer
-    Private Curve(15) As EComboBox
-    Private Polarity(15) As EComboBox
-    Private Param1(15) As ENumericUpDown
-    Private Param2(15) As ENumericUpDown
-    Private Ratio(15) As ENumericUpDown
-    Private shouldNoteOnOff(15) As Boolean
-    Private ANumUpDown(23) As CustomKnob
-    Private BNumUpDown(23) As CustomKnob
-    Private RevNumUpDown(23) As CustomKnob
-    Private VarNumUpDown(23) As CustomKnob
-    Private MfxNumUpDown(23) As CustomKnob
+    ''' <summary>
+    ''' Creates the controls that the code uses: the part selector, the name box and the keyboard
+    ''' panel around the ten pages. Every TableLayoutPanel starts empty, because the Disp routines
+    ''' clear and fill them. Nothing here sets a value that would fire a handler before Load sets f1.
+    ''' </summary>
+    Private Sub InitializeComponent()
+        Me.CBPartNo = New ComboBox With {.Width = 60}
+        Me.TBPartName = New TextBox With {.Width = 200}
+        Me.KeyboardPanel = New Panel With {.Dock = DockStyle.Bottom, .Height = 104}
+        Me.IsInsAOn = New CheckBox With {.Text = "Insertion A", .AutoSize = True}
+        Me.IsInsBOn = New CheckBox With {.Text = "Insertion B", .AutoSize = True}
+        Me.InsConnect = New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 120}
+        Me.InsConnect.Items.AddRange({"Parallel", "Ins A > B", "Ins B > A"})
+        Me.IsRevOn = New CheckBox With {.Text = "Reverb", .AutoSize = True}
+        Me.IsVarOn = New CheckBox With {.Text = "Variation", .AutoSize = True}
+        Me.IsMfxOn = New CheckBox With {.Text = "Master Effect", .AutoSize = True}
+        Me.IsMEQOn = New CheckBox With {.Text = "Master EQ", .AutoSize = True}
+        Me.IsExLFO2On = New CheckBox With {.Text = "LFO2 Extended Speed", .AutoSize = True}
+        Me.IsElLFOExOn = New CheckBox With {.Text = "Element LFO Extended Speed", .AutoSize = True}
+        Me.DrumKeySw = New CheckBox With {.Text = "Key Sw", .AutoSize = True}
+        Me.EGCanvas = New PictureBox With {.Size = New Size(400, 200)}
+        Me.FMEGCanvas = New PictureBox With {.Size = New Size(400, 200)}
+        Me.DrumKeyEGCanvas = New PictureBox With {.Size = New Size(400, 200)}
+        Me.AlgorithmPicture = New PictureBox
+        Me.Panel1 = New Panel With {.Size = New Size(240, 180)}
+        Me.Panel1.Controls.Add(Me.AlgorithmPicture)
+        Me.VolumePanPanel = NewTable(7) : Me.PBPanel = NewTable(4) : Me.PortaPanel = NewTable(4)
+        Me.G_FEGPanel = NewTable(7) : Me.G_AEGPanel = NewTable(4) : Me.EQ3Panel = NewTable(7) : Me.EQ2Panel = NewTable(9)
+        Me.CTable = NewTable(17) : Me.CSTable = NewTable(8)
+        Me.InsAPanel = NewTable(3) : Me.InsBPanel = NewTable(3) : Me.RevPanel = NewTable(3) : Me.VarPanel = NewTable(3)
+        Me.MfxPanel = NewTable(3) : Me.MEQPanel = NewTable(5)
+        Me.PartLFOPanel1 = NewTable(7) : Me.PartLFOPanel2 = NewTable(4) : Me.PartLFOPanel3 = NewTable(9) : Me.PartLFOPanel4 = NewTable(10)
+        Me.FMLFO2Panel1 = NewTable(5) : Me.FMLFO2Panel2 = NewTable(9)
+        Me.AWMEditPanel1 = NewTable(15) : Me.AWMEditPanel2 = NewTable(1) : Me.AWMEditPanel3 = NewTable(6)
+        Me.AWMEditPanel4 = NewTable(5) : Me.AWMEditPanel5 = NewTable(5) : Me.AWMEditPanel6 = NewTable(3)
+        Me.DrumKeyNamePanel = NewTable(6) : Me.DrumKeyParamPanel = NewTable(7) : Me.DrumKeyLPPanel = NewTable(6)
+        Me.DrumKeyEGPanel = NewTable(4) : Me.DrumKeyFPanel = NewTable(4) : Me.DrumKeyEQPanel = NewTable(3)
+        Me.FMEditPanel1 = NewTable(14) : Me.FMEditPanel2 = NewTable(1) : Me.FMEditPanel3 = NewTable(5)
+        Me.FMEditPanel4 = NewTable(1) : Me.FMEditPanel5 = NewTable(6)
+        Me.ArpPanel1 = NewTable(5) : Me.ArpPanel2 = NewTable(4) : Me.ArpPanel3 = NewTable(4) : Me.ArpPanel4 = NewTable(8)
 
-    Public Sub New()
-        InitializeComponent()
+        ' The page order is fixed: ControlAssign is page 1, and AWMEdit, DrumEdit and FMEdit are 6, 7 and 8.
+        Me.General = NewPage("General", VolumePanPanel, EQ3Panel, EQ2Panel, PBPanel, PortaPanel, G_FEGPanel, G_AEGPanel)
+        Me.ControlAssign = NewPage("ControlAssign", CTable, CSTable)
+        Me.TabPage1 = NewPage("InsEffect", IsInsAOn, IsInsBOn, InsConnect, InsAPanel, InsBPanel)
+        Me.TabPage2 = NewPage("Rev Var", IsRevOn, RevPanel, IsVarOn, VarPanel)
+        Me.TabPage3 = NewPage("MasterEffect", IsMfxOn, MfxPanel, IsMEQOn, MEQPanel)
+        Me.PartLFO = NewPage("PartLFO", PartLFOPanel1, PartLFOPanel2, PartLFOPanel3, PartLFOPanel4, IsExLFO2On, FMLFO2Panel1, FMLFO2Panel2)
+        Me.TabPage5 = NewPage("AWMEdit", AWMEditPanel1, AWMEditPanel2, AWMEditPanel3, EGCanvas, AWMEditPanel4, IsElLFOExOn, AWMEditPanel5, AWMEditPanel6)
+        Me.TabPage4 = NewPage("DrumEdit", DrumKeySw, DrumKeyNamePanel, DrumKeyParamPanel, DrumKeyLPPanel, DrumKeyEGPanel, DrumKeyEGCanvas, DrumKeyFPanel, DrumKeyEQPanel)
+        Me.TabPage6 = NewPage("FMEdit", Panel1, FMEditPanel2, FMEditPanel1, FMEditPanel4, FMEditPanel5, FMEGCanvas, FMEditPanel3)
+        Me.TabPage7 = NewPage("Arpeggio", ArpPanel1, ArpPanel2, ArpPanel3, ArpPanel4)
+        Me.SelectedTab = New TabControl With {.Dock = DockStyle.Fill}
+        Me.SelectedTab.TabPages.AddRange({General, ControlAssign, TabPage1, TabPage2, TabPage3, PartLFO, TabPage5, TabPage4, TabPage6, TabPage7})
+
+        Dim TopPanel As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 30}
+        TopPanel.Controls.AddRange({CBPartNo, TBPartName})
+        Me.Controls.Add(Me.SelectedTab)
+        Me.Controls.Add(TopPanel)
+        Me.Controls.Add(Me.KeyboardPanel)
+        Me.ClientSize = New Size(1200, 800)
+        Me.KeyPreview = True
+        Me.Name = "Form2"
+        Me.Text = "Edit"
     End Sub
 
-    Private Sub DispArpeggio()
-        ArpPanel1.Controls.ClearAndDispose()
-        ArpPanel2.Controls.ClearAndDispose()
-        ArpPanel3.Controls.ClearAndDispose()
-        ArpPanel4.Controls.ClearAndDispose()
-
-        Dim ArpCno As Integer
-        Dim ArpPno As Integer
-        Dim i As Integer
-        Dim mes() As Byte = {&HF0, &H43, 0, &H7F, &H1C, &HFF, &HFF, ProductId, &H30, &H47, 00}
-        If PartNo = -1 Then Exit Sub
-
-        mes(8) = &H30 : mes(9) = &H47
-        ArpCno = f1.ByteSearch(f1.DumpC, RecvLenC, mes, 11, 0)
-        If ArpCno < 0 Then Exit Sub
-        ArpCno = ArpCno + 11
-
-        mes(8) = &H31 : mes(9) = &H60 + PartNo
-        ArpPno = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, mes, 11, 0)
-        If ArpPno < 0 Then Exit Sub
-        ArpPno = ArpPno + 11
-
-        'Master Sw
-        Dim swArpMaster As New CheckBox
-
-        swArpMaster.CheckState = f1.DumpC(ArpCno + 3)
-        ArpPanel1.Controls.Add(swArpMaster, 0, 0)
-        AddHandler swArpMaster.CheckedChanged, AddressOf ArpMasterSw_CheckedChanged
-
-
-        'Part Sw
-        Dim swArpPart As New CheckBox
-        swArpPart.CheckState = f1.DumpP(PartNo)(ArpPno)
-        ArpPanel1.Controls.Add(swArpPart, 1, 0)
-        AddHandler swArpPart.CheckedChanged, AddressOf ArpPartSw_CheckedChanged
-
-        'SyncQuantize
-        Dim coSyncQuantize As New ComboBox
-        coSyncQuantize.Items.AddRange(New Object() {"Off", "60", "80", "120", "160", "240", "320", "480"})
-        coSyncQuantize.DropDownStyle = ComboBoxStyle.DropDownList
-        coSyncQuantize.SelectedIndex = f1.DumpC(ArpCno + 4)
-        ArpPanel1.Controls.Add(coSyncQuantize, 2, 0)
-        AddHandler coSyncQuantize.SelectedIndexChanged, AddressOf ArpSyncQuantize_SelectedIndexchanged
-
-        'PlayOnly
-        Dim swPlayOnly As New CheckBox
-        swPlayOnly.CheckState = f1.DumpP(PartNo)(ArpPno + 3)
-        ArpPanel1.Controls.Add(swPlayOnly, 3, 0)
-        AddHandler swPlayOnly.CheckedChanged, AddressOf ArpPlayOnly_CheckedChanged
-
-        'Loop
-        Dim swLoop As New CheckBox
-        swLoop.CheckState = f1.DumpP(PartNo)(ArpPno + 6)
-        ArpPanel1.Controls.Add(swLoop, 4, 0)
-        AddHandler swLoop.CheckedChanged, AddressOf ArpLoop_CheckedChanged
-
-        'Hold
-        Dim coHold As New ComboBox
-        coHold.Items.AddRange(New Object() {"Sync-Off", "Off", "On"})
-        coHold.DropDownStyle = ComboBoxStyle.DropDownList
-        coHold.SelectedIndex = f1.DumpP(PartNo)(ArpPno + 7)
-        ArpPanel2.Controls.Add(coHold, 0, 0)
-        AddHandler coHold.SelectedIndexChanged, AddressOf ArpHold_SelectedIndexchanged
-
-        'Key Mode
-        Dim coKeyMode As New ComboBox
-        coKeyMode.Items.AddRange(New Object() {"Sort", "Thru", "Direct", "Sort+Drct", "Thru+Drct"})
-        coKeyMode.DropDownStyle = ComboBoxStyle.DropDownList
-        coKeyMode.SelectedIndex = f1.DumpP(PartNo)(ArpPno + 13)
-        ArpPanel2.Controls.Add(coKeyMode, 1, 0)
-        AddHandler coKeyMode.SelectedIndexChanged, AddressOf ArpKeyMode_SelectedIndexchanged
-
-        'VelocityRateOffset
-        Dim kbVelocityRateOffset As New CustomKnob(100, 28, 28, 228, Color.Red, Color.White, Color.ForestGreen, AddressOf minus128, Nothing)
-        kbVelocityRateOffset.Value = f1.DumpC(ArpCno + 9) * 128 + f1.DumpC(ArpCno + 10)
-        ArpPanel2.Controls.Add(kbVelocityRateOffset, 2, 0)
-        AddHandler kbVelocityRateOffset.ValueChanged, AddressOf ArpVelocityRateOffset_ValueChanged
-
-        'GateTimeRateOffset
-        Dim kbGateTimeRateOffset As New CustomKnob(100, 28, 28, 228, Color.Red, Color.White, Color.ForestGreen, AddressOf minus128, Nothing)
-        kbGateTimeRateOffset.Value = f1.DumpC(ArpCno + 7) * 128 + f1.DumpC(ArpCno + 8)
-        ArpPanel2.Controls.Add(kbGateTimeRateOffset, 3, 0)
-        AddHandler kbGateTimeRateOffset.ValueChanged, AddressOf ArpGateTimeRateOffset_ValueChanged
-
-        'Velocity Limit
-        Dim rbVelocityLimit As New RangeBar(120, 28, 0, 127, Color.FromArgb(231, 71, 46), Color.White, Color.FromArgb(82, 144, 139), Nothing, Nothing)
-        rbVelocityLimit.Value1 = f1.DumpP(PartNo)(ArpPno + 11)
-        rbVelocityLimit.Value2 = f1.DumpP(PartNo)(ArpPno + 12)
-        ArpPanel3.Controls.Add(rbVelocityLimit, 0, 0)
-        AddHandler rbVelocityLimit.Value1Changed, AddressOf ArpVelocityLimit_ValueLowChanged
-        AddHandler rbVelocityLimit.Value2Changed, AddressOf ArpVelocityLimit_ValueHighChanged
-
-        'Note Limit
-        Dim rbNoteLimit As New RangeBar(120, 28, 0, 127, Color.FromArgb(231, 71, 46), Color.White, Color.FromArgb(82, 144, 139), AddressOf k2tone2, Nothing)
-        rbNoteLimit.Value1 = f1.DumpP(PartNo)(ArpPno + 9)
-        rbNoteLimit.Value2 = f1.DumpP(PartNo)(ArpPno + 10)
-        ArpPanel3.Controls.Add(rbNoteLimit, 1, 0)
-        AddHandler rbNoteLimit.Value1Changed, AddressOf ArpNoteLimit_ValueLowChanged
-        AddHandler rbNoteLimit.Value2Changed, AddressOf ArpNoteLimit_ValueHighChanged
-
-        'OctaveShift
-        Dim kbOctaveShift As New CustomKnob(100, 28, 54, 74, Color.Red, Color.White, Color.ForestGreen, AddressOf EGOffset, Nothing)
-        kbOctaveShift.Value = f1.DumpP(PartNo)(ArpPno + 31)
-        ArpPanel3.Controls.Add(kbOctaveShift, 2, 0)
-        AddHandler kbOctaveShift.ValueChanged, AddressOf ArpOctaveShift_ValueChanged
-
-        'OctaveRange
-        Dim kbOctaveRange As New CustomKnob(100, 28, 61, 67, Color.Red, Color.White, Color.ForestGreen, AddressOf EGOffset, Nothing)
-        kbOctaveRange.Value = f1.DumpP(PartNo)(ArpPno + 30)
-        ArpPanel3.Controls.Add(kbOctaveRange, 3, 0)
-        AddHandler kbOctaveRange.ValueChanged, AddressOf ArpOctaveRange_ValueChanged
-
-        For i = 0 To 7
-            Dim Nlabel As New Label
-            Nlabel.TextAlign = ContentAlignment.MiddleCenter
-            Nlabel.BorderStyle = BorderStyle.Fixed3D
-            Nlabel.Text = (i + 1).ToString
-            ArpPanel4.Controls.Add(Nlabel, 1, i)
-
-            ArpSelect(i) = New RadioButton
-            If f1.DumpC(ArpCno) = i Then
-                ArpSelect(i).Checked = True
-            Else
-                ArpSelect(i).Checked = False
-            End If
-            ArpPanel4.Controls.Add(ArpSelect(i), 0, i)
-            AddHandler ArpSelect(i).Click, AddressOf ArpSelect_Click
-
-            ArpN(i) = New Label
-            ArpN(i).TextAlign = ContentAlignment.MiddleCenter
-            ArpN(i).BorderStyle = BorderStyle.Fixed3D
-            ArpNo(i) = f1.DumpP(PartNo)(ArpPno + 69 + i * 3) * 128 + f1.DumpP(PartNo)(ArpPno + 70 + i * 3)
-            If (ArpNo(i) = 0) Then
-                ArpN(i).Text = "Off"
-                ArpPanel4.Controls.Add(ArpN(i), 2, i)
-                'ArpCat
-                ArpCat(i) = New Label
-                ArpCat(i).TextAlign = ContentAlignment.MiddleCenter
-                ArpCat(i).BorderStyle = BorderStyle.Fixed3D
-                ArpCat(i).Text = ""
-                ArpPanel4.Controls.Add(ArpCat(i), 3, i)
-
-                'ArpSubCat
-                ArpSubCat(i) = New Label
-                ArpSubCat(i).TextAlign = ContentAlignment.MiddleCenter
-                ArpSubCat(i).BorderStyle = BorderStyle.Fixed3D
-                ArpSubCat(i).Text = ""
-                ArpPanel4.Controls.Add(ArpSubCat(i), 4, i)
-
-                'ArpName
-                ArpName(i) = New Button
-                ArpName(i).ForeColor = Color.White
-                ArpName(i).BackColor = Color.FromArgb(82, 144, 139)
-                ArpName(i).Width = 150
-                ArpName(i).Text = ""
-                ArpPanel4.Controls.Add(ArpName(i), 5, i)
-                AddHandler ArpName(i).Click, AddressOf ArpName_Click
-            Else
-                ArpN(i).Text = ArpNo(i).ToString
-                ArpPanel4.Controls.Add(ArpN(i), 2, i)
-
-                'ArpCat
-                ArpCat(i) = New Label
-                ArpCat(i).TextAlign = ContentAlignment.MiddleCenter
-                ArpCat(i).BorderStyle = BorderStyle.Fixed3D
-                ArpCat(i).Text = f1.ArpList(ArpNo(i) - 1)(0)
-                ArpPanel4.Controls.Add(ArpCat(i), 3, i)
-
-                'ArpSubCat
-                ArpSubCat(i) = New Label
-                ArpSubCat(i).TextAlign = ContentAlignment.MiddleCenter
-                ArpSubCat(i).BorderStyle = BorderStyle.Fixed3D
-                ArpSubCat(i).Text = f1.ArpList(ArpNo(i) - 1)(1)
-                ArpPanel4.Controls.Add(ArpSubCat(i), 4, i)
-
-                'ArpName
-                ArpName(i) = New Button
-                ArpName(i).ForeColor = Color.White
-                ArpName(i).BackColor = Color.FromArgb(82, 144, 139)
-                ArpName(i).Width = 150
-                ArpName(i).Text = f1.ArpList(ArpNo(i) - 1)(3)
-                ArpPanel4.Controls.Add(ArpName(i), 5, i)
-                AddHandler ArpName(i).Click, AddressOf ArpName_Click
-            End If
-            ArpVelocityRate(i) = New CustomKnob(100, 28, 28, 228, Color.Red, Color.White, Color.ForestGreen, AddressOf minus128, Nothing)
-            ArpVelocityRate(i).Value = f1.DumpP(PartNo)(ArpPno + 36 + 4 * i) * 128 + f1.DumpP(PartNo)(ArpPno + 37 + 4 * i)
-            ArpPanel4.Controls.Add(ArpVelocityRate(i), 6, i)
-            AddHandler ArpVelocityRate(i).ValueChanged, AddressOf ArpVelocityRate_ValueChanged
-
-            ArpGateTimeRate(i) = New CustomKnob(100, 28, 28, 228, Color.Red, Color.White, Color.ForestGreen, AddressOf minus128, Nothing)
-            ArpGateTimeRate(i).Value = f1.DumpP(PartNo)(ArpPno + 38 + 4 * i) * 128 + f1.DumpP(PartNo)(ArpPno + 39 + 4 * i)
-            ArpPanel4.Controls.Add(ArpGateTimeRate(i), 7, i)
-            AddHandler ArpGateTimeRate(i).ValueChanged, AddressOf ArpGateTimeRate_ValueChanged
-        Next
-    End Sub
-
-    Private Sub ArpSyncQuantize_SelectedIndexchanged(sender As ComboBox, e As System.EventArgs)
-        Dim b(2) As Byte
-        b(0) = sender.SelectedIndex
-
-        f1.PutSysParam(&H30, &H47, 4, b, 1)
-        f1.PutSysParamMem(-1, &H30, &H47, 4, b, 1)
-    End Sub
-
-    Private Sub ArpHold_SelectedIndexchanged(sender As ComboBox, e As System.EventArgs)
-        Dim b(2) As Byte
-        b(0) = sender.SelectedIndex
-
-        f1.PutSysParam(&H31, &H60 + PartNo, 7, b, 1)
-        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 7, b, 1)
-    End Sub
-
-    Private Sub ArpKeyMode_SelectedIndexchanged(sender As ComboBox, e As System.EventArgs)
-        Dim b(2) As Byte
-        b(0) = sender.SelectedIndex
-
-        f1.PutSysParam(&H31, &H60 + PartNo, 13, b, 1)
-        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 13, b, 1)
-    End Sub
-
-    Private Sub ArpMasterSw_CheckedChanged(sender As CheckBox, e As System.EventArgs)
-        Dim b(2) As Byte
-        b(0) = sender.CheckState
-
-        f1.PutSysParam(&H30, &H47, 3, b, 1)
-        f1.PutSysParamMem(-1, &H30, &H47, 3, b, 1)
-    End Sub
-
-    Private Sub ArpPlayOnly_CheckedChanged(sender As CheckBox, e As System.EventArgs)
-        Dim b(2) As Byte
-        b(0) = sender.CheckState
-
-        f1.PutSysParam(&H31, &H60 + PartNo, 3, b, 1)
-        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 3, b, 1)
-    End Sub
-
-    Private Sub ArpLoop_CheckedChanged(sender As CheckBox, e As System.EventArgs)
-        Dim b(2) As Byte
-        b(0) = sender.CheckState
-
-        f1.PutSysParam(&H31, &H60 + PartNo, 6, b, 1)
-        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 6, b, 1)
-    End Sub
-
-    Private Sub ArpPartSw_CheckedChanged(sender As CheckBox, e As System.EventArgs)
-        Dim b(2) As Byte
-        b(0) = sender.CheckState
-
-        f1.PutSysParam(&H31, &H60 + PartNo, 0, b, 1)
-        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 0, b, 1)
-    End Sub
-
-    Private Sub ArpName_Click(sender As Button, e As System.EventArgs)
-        sender.BackColor = Color.Navy
-        sender.Text = "loading..."
-        sender.Refresh()
-
-        ArpSelNo = Array.IndexOf(ArpName, sender)
-        Dim ArpSearchForm As New ArpSearch
-        ArpSearchForm.ShowDialog(Me)
-        sender.BackColor = Color.FromArgb(82, 144, 139)
-
-        DispArpeggio()
-        ArpSearchForm.Dispose()
-
-        ActiveControl = Nothing
-    End Sub
-
-    Private Sub ArpSelect_Click(sender As RadioButton, e As System.EventArgs)
-        Dim index As Integer = Array.IndexOf(ArpSelect, sender)
-        Dim b(2) As Byte
-        b(0) = index
-
-        f1.PutSysParam(&H30, &H47, 0, b, 1)
-        f1.PutSysParamMem(-1, &H30, &H47, 0, b, 1)
-    End Sub
-
-    Private Sub ArpOctaveShift_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
-        Dim b(2) As Byte
-        b(0) = e.Value
-
-        f1.PutSysParam(&H31, &H60 + PartNo, 31, b, 1)
-        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 31, b, 1)
-    End Sub
-
-    Private Sub ArpOctaveRange_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
-        Dim b(2) As Byte
-        b(0) = e.Value
-
-        f1.PutSysParam(&H31, &H60 + PartNo, 30, b, 1)
-        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 30, b, 1)
-    End Sub
-
-    Private Sub ArpVelocityRateOffset_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
-        Dim b(2) As Byte
-        b(0) = Int(e.Value / 128)
-        b(1) = e.Value Mod 128
-
-        f1.PutSysParam(&H30, &H47, 9, b, 2)
-        f1.PutSysParamMem(-1, &H30, &H47, 9, b, 2)
-    End Sub
-
-    Private Sub ArpGateTimeRateOffset_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
-        Dim b(2) As Byte
-        b(0) = Int(e.Value / 128)
-        b(1) = e.Value Mod 128
-
-        f1.PutSysParam(&H30, &H47, 7, b, 2)
-        f1.PutSysParamMem(-1, &H30, &H47, 7, b, 2)
-    End Sub
-
-    Private Sub ArpVelocityLimit_ValueLowChanged(sender As RangeBar, e As RangeBarEventArgs)
-        Dim b(2) As Byte
-        b(0) = e.Value1
-
-        f1.PutSysParam(&H31, &H60 + PartNo, 11, b, 1)
-        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 11, b, 1)
-    End Sub
-
-    Private Sub ArpVelocityLimit_ValueHighChanged(sender As RangeBar, e As RangeBarEventArgs)
-        Dim b(2) As Byte
-        b(0) = e.Value2
-
-        f1.PutSysParam(&H31, &H60 + PartNo, 12, b, 1)
-        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 12, b, 1)
-    End Sub
-
-    Private Sub ArpNoteLimit_ValueLowChanged(sender As RangeBar, e As RangeBarEventArgs)
-        Dim b(2) As Byte
-        b(0) = e.Value1
-
-        f1.PutSysParam(&H31, &H60 + PartNo, 9, b, 1)
-        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 9, b, 1)
-    End Sub
-
-    Private Sub ArpNoteLimit_ValueHighChanged(sender As RangeBar, e As RangeBarEventArgs)
-        Dim b(2) As Byte
-        b(0) = e.Value2
-
-        f1.PutSysParam(&H31, &H60 + PartNo, 10, b, 1)
-        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 10, b, 1)
-    End Sub
-
-    Private Sub ArpVelocityRate_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
-        Dim index As Integer = Array.IndexOf(ArpVelocityRate, sender)
-        Dim b(2) As Byte
-        b(0) = Int(e.Value / 128)
-        b(1) = e.Value Mod 128
-
-        f1.PutSysParam(&H31, &H60 + PartNo, 36 + 4 * index, b, 2)
-        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 36 + 4 * index, b, 2)
-    End Sub
-
+    Private Shared Function NewTable(columns As Integer) As TableLayoutPanel
+        Return New TableLayoutPanel With {.ColumnCount = columns, .AutoSize = True}
+    End Function
+
+    ''' <summary>Returns a page that stacks the given controls from top to bottom and scrolls.</summary>
+    Private Shared Function NewPage(text As String, ParamArray items As Control()) As TabPage
+        Dim Page As New TabPage(text)
+        Dim Flow As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .AutoScroll = True}
+        Flow.Controls.AddRange(items)
+        Page.Controls.Add(Flow)
+        Return Page
+    End Function
+
+    Friend WithEvents SelectedTab As TabControl
+    Friend WithEvents General As TabPage
+    Friend WithEvents ControlAssign As TabPage
+    Friend WithEvents TBPartName As TextBox
+    Friend WithEvents CTable As TableLayoutPanel
+    Friend WithEvents Label2 As Label
+    Friend WithEvents Label1 As Label
+    Friend WithEvents Label5 As Label
+    Friend WithEvents Label4 As Label
+    Friend WithEvents Label3 As Label
+    Friend WithEvents CSTable As TableLayoutPanel
+    Friend WithEvents Label6 As Label
+    Friend WithEvents PortaPanel As TableLayoutPanel
+    Friend WithEvents PBPanel As TableLayoutPanel
+    Friend WithEvents Label15 As Label
+    Friend WithEvents Label14 As Label
+    Friend WithEvents Label13 As Label
+    Friend WithEvents Label12 As Label
+    Friend WithEvents Label11 As Label
+    Friend WithEvents Label10 As Label
+    Friend WithEvents Label9 As Label
+    Friend WithEvents Label8 As Label
+    Friend WithEvents Label7 As Label
+    Friend WithEvents KeyboardPanel As Panel
+    Friend WithEvents TabPage1 As TabPage
+    Friend WithEvents InsAPanel As TableLayoutPanel
+    Friend WithEvents InsConnect As ComboBox
+    Friend WithEvents IsInsAOn As CheckBox
+    Friend WithEvents Label16 As Label
+    Friend WithEvents Label17 As Label
+    Friend WithEvents IsInsBOn As CheckBox
+    Friend WithEvents InsBPanel As TableLayoutPanel
+    Friend WithEvents TabPage2 As TabPage
+    Friend WithEvents Label19 As Label
+    Friend WithEvents Label18 As Label
+    Friend WithEvents VarPanel As TableLayoutPanel
+    Friend WithEvents RevPanel As TableLayoutPanel
+    Friend WithEvents TabPage3 As TabPage
+    Friend WithEvents Label20 As Label
+    Friend WithEvents MfxPanel As TableLayoutPanel
+    Friend WithEvents IsVarOn As CheckBox
+    Friend WithEvents IsRevOn As CheckBox
+    Friend WithEvents IsMfxOn As CheckBox
+    Friend WithEvents G_AEGPanel As TableLayoutPanel
+    Friend WithEvents G_FEGPanel As TableLayoutPanel
+    Friend WithEvents Label33 As Label
+    Friend WithEvents Label32 As Label
+    Friend WithEvents Label31 As Label
+    Friend WithEvents Label27 As Label
+    Friend WithEvents Label28 As Label
+    Friend WithEvents Label29 As Label
+    Friend WithEvents Label30 As Label
+    Friend WithEvents Label26 As Label
+    Friend WithEvents Label25 As Label
+    Friend WithEvents Label24 As Label
+    Friend WithEvents Label23 As Label
+    Friend WithEvents Label22 As Label
+    Friend WithEvents Label21 As Label
+    Friend WithEvents TabPage4 As TabPage
+    Friend WithEvents DrumKeyNamePanel As TableLayoutPanel
+    Friend WithEvents DrumKeyParamPanel As TableLayoutPanel
+    Friend WithEvents DrumKeySw As CheckBox
+    Friend WithEvents Label40 As Label
+    Friend WithEvents Label39 As Label
+    Friend WithEvents Label38 As Label
+    Friend WithEvents Label37 As Label
+    Friend WithEvents Label36 As Label
+    Friend WithEvents Label35 As Label
+    Friend WithEvents Label34 As Label
+    Friend WithEvents Label43 As Label
+    Friend WithEvents Label42 As Label
+    Friend WithEvents Label41 As Label
+    Friend WithEvents Label44 As Label
+    Friend WithEvents Label46 As Label
+    Friend WithEvents Label45 As Label
+    Friend WithEvents Label47 As Label
+    Friend WithEvents DrumKeyLPPanel As TableLayoutPanel
+    Friend WithEvents PartLFO As TabPage
+    Friend WithEvents Label69 As Label
+    Friend WithEvents PartLFOPanel4 As TableLayoutPanel
+    Friend WithEvents Label70 As Label
+    Friend WithEvents Label68 As Label
+    Friend WithEvents Label60 As Label
+    Friend WithEvents Label56 As Label
+    Friend WithEvents Label57 As Label
+    Friend WithEvents Label58 As Label
+    Friend WithEvents Label59 As Label
+    Friend WithEvents PartLFOPanel2 As TableLayoutPanel
+    Friend WithEvents Label48 As Label
+    Friend WithEvents Label49 As Label
+    Friend WithEvents Label50 As Label
+    Friend WithEvents Label71 As Label
+    Friend WithEvents Label51 As Label
+    Friend WithEvents Label52 As Label
+    Friend WithEvents Label53 As Label
+    Friend WithEvents PartLFOPanel1 As TableLayoutPanel
+    Friend WithEvents Label67 As Label
+    Friend WithEvents Label66 As Label
+    Friend WithEvents Label65 As Label
+    Friend WithEvents Label64 As Label
+    Friend WithEvents Label63 As Label
+    Friend WithEvents Label62 As Label
+    Friend WithEvents Label61 As Label
+    Friend WithEvents Label55 As Label
+    Friend WithEvents Label54 As Label
+    Friend WithEvents PartLFOPanel3 As TableLayoutPanel
+    Friend WithEvents Label73 As Label
+    Friend WithEvents Label72 As Label
+    Friend WithEvents TabPage5 As TabPage
+    Friend WithEvents AWMEditPanel3 As TableLayoutPanel
+    Friend WithEvents EGCanvas As PictureBox
+    Friend WithEvents AWMEditPanel2 As TableLayoutPanel
+    Friend WithEvents Label76 As Label
+    Friend WithEvents Label75 As Label
+    Friend WithEvents Label74 As Label
+    Friend WithEvents Label83 As Label
+    Friend WithEvents Label82 As Label
+    Friend WithEvents Label81 As Label
+    Friend WithEvents Label80 As Label
+    Friend WithEvents Label79 As Label
+    Friend WithEvents Label78 As Label
+    Friend WithEvents Label77 As Label
+    Friend WithEvents Label84 As Label
+    Friend WithEvents AWMEditPanel1 As TableLayoutPanel
+    Friend WithEvents Label94 As Label
+    Friend WithEvents Label93 As Label
+    Friend WithEvents Label92 As Label
+    Friend WithEvents Label91 As Label
+    Friend WithEvents Label90 As Label
+    Friend WithEvents Label89 As Label
+    Friend WithEvents Label88 As Label
+    Friend WithEvents Label87 As Label
+    Friend WithEvents Label86 As Label
+    Friend WithEvents Label85 As Label
+    Friend WithEvents Label98 As Label
+    Friend WithEvents Label97 As Label
+    Friend WithEvents Label96 As Label
+    Friend WithEvents Label95 As Label
+    Friend WithEvents AWMEditPanel4 As TableLayoutPanel
+    Friend WithEvents Label102 As Label
+    Friend WithEvents Label101 As Label
+    Friend WithEvents Label100 As Label
+    Friend WithEvents Label99 As Label
+    Friend WithEvents AWMEditPanel5 As TableLayoutPanel
+    Friend WithEvents Label110 As Label
+    Friend WithEvents Label109 As Label
+    Friend WithEvents Label108 As Label
+    Friend WithEvents Label107 As Label
+    Friend WithEvents Label106 As Label
+    Friend WithEvents Label105 As Label
+    Friend WithEvents Label104 As Label
+    Friend WithEvents Label168 As Label
+    Friend WithEvents Label169 As Label
+    Friend WithEvents Label170 As Label
+    Friend WithEvents Label191 As Label
+    Friend WithEvents Label183 As Label
+    Friend WithEvents Label184 As Label
+    Friend WithEvents Label187 As Label
+    Friend WithEvents Label190 As Label
+    Friend WithEvents Label181 As Label
+    Friend WithEvents Label185 As Label
+    Friend WithEvents EQ2Panel As TableLayoutPanel
+    Friend WithEvents Label186 As Label
+    Friend WithEvents Label188 As Label
+    Friend WithEvents Label189 As Label
+    Friend WithEvents Label176 As Label
+    Friend WithEvents Label193 As Label
+    Friend WithEvents Label192 As Label
+    Friend WithEvents Label202 As Label
+    Friend WithEvents Label201 As Label
+    Friend WithEvents Label200 As Label
+    Friend WithEvents Label199 As Label
+    Friend WithEvents Label198 As Label
+    Friend WithEvents Label197 As Label
+    Friend WithEvents Label196 As Label
+    Friend WithEvents Label195 As Label
+    Friend WithEvents Lebel195 As Label
+    Friend WithEvents MEQPanel As TableLayoutPanel
+    Friend WithEvents IsMEQOn As CheckBox
+    Friend WithEvents Label194 As Label
+    Friend WithEvents Label203 As Label
+    Friend WithEvents Label214 As Label
+    Friend WithEvents Label215 As Label
+    Friend WithEvents Label217 As Label
+    Friend WithEvents Label218 As Label
+    Friend WithEvents DrumKeyFPanel As TableLayoutPanel
+    Friend WithEvents DrumKeyEGCanvas As PictureBox
+    Friend WithEvents Label205 As Label
+    Friend WithEvents Label206 As Label
+    Friend WithEvents Label208 As Label
+    Friend WithEvents Label209 As Label
+    Friend WithEvents Label210 As Label
+    Friend WithEvents DrumKeyEGPanel As TableLayoutPanel
+    Friend WithEvents Label204 As Label
+    Friend WithEvents TabPage7 As TabPage
+    Friend WithEvents ArpPanel4 As TableLayoutPanel
+    Friend WithEvents Label231 As Label
+    Friend WithEvents Label232 As Label
+    Friend WithEvents Label227 As Label
+    Friend WithEvents Label228 As Label
+    Friend WithEvents Label229 As Label
+    Friend WithEvents Label230 As Label
+    Friend WithEvents Label223 As Label
+    Friend WithEvents ArpPanel3 As TableLayoutPanel
+    Friend WithEvents Label224 As Label
+    Friend WithEvents Label225 As Label
+    Friend WithEvents Label226 As Label
+    Friend WithEvents Label222 As Label
+    Friend WithEvents Label216 As Label
+    Friend WithEvents ArpPanel2 As TableLayoutPanel
+    Friend WithEvents Label219 As Label
+    Friend WithEvents Label220 As Label
+    Friend WithEvents Label221 As Label
+    Friend WithEvents Label207 As Label
+    Friend WithEvents ArpPanel1 As TableLayoutPanel
+    Friend WithEvents Label211 As Label
+    Friend WithEvents Label212 As Label
+    Friend WithEvents Label213 As Label
+    Friend WithEvents Label235 As Label
+    Friend WithEvents Label237 As Label
+    Friend WithEvents Label238 As Label
+    Friend WithEvents Label239 As Label
+    Friend WithEvents Label240 As Label
+    Friend WithEvents AWMEditPanel6 As TableLayoutPanel
+    Friend WithEvents Label233 As Label
+    Friend WithEvents Label234 As Label
+    Friend WithEvents Label236 As Label
+    Friend WithEvents Label241 As Label
 End Class

@@ -62,6 +62,133 @@ Partial Public Class Form2
     Private LFO2AMD As CustomKnob
     Private LFO2FMD As CustomKnob
 
+    Private ArpSelect(7) As RadioButton
+    Private ArpN(7) As Label
+    Private ArpCat(7) As Label
+    Private ArpSubCat(7) As Label
+    Private ArpName(7) As Button
+    Private ArpVelocityRate(7) As CustomKnob
+    Private ArpGateTimeRate(7) As CustomKnob
+    Public ArpNo(7) As Integer
+    Private FMEGSelect(3) As RadioButton
+    Private FMOpSelect(7) As RadioButton
+    Private FMFreqMode(7) As ComboBox
+    Private FMCoarse(7) As CustomKnob
+    Private FMFine(7) As CustomKnob
+    Private FMFreq(7) As Label
+    Private FMFreqency(7) As Label
+    Private FMDetune(7) As CustomKnob
+    Private FMPKFSens(7) As CustomKnob
+    Private FMOpLevel(7) As CustomKnob
+    Private FMSpectral(7) As ComboBox
+    Private FMSkirt(7) As CustomKnob
+    Private FMOscResonance(7) As CustomKnob
+    Private FMOscKeyOnReset(7) As ComboBox
+    Private FMPVSens(7) As CustomKnob
+    Private FMOpPEGAttackTime(7) As CustomKnob
+    Private FMOpPEGDecayTime(7) As CustomKnob
+    Private FMOpPEGInitialLevel(7) As CustomKnob
+    Private FMOpPEGAttackLevel(7) As CustomKnob
+    Private FMAEGAttackTime(7) As CustomKnob
+    Private FMAEGHoldTime(7) As CustomKnob
+    Private FMAEGDecay1Time(7) As CustomKnob
+    Private FMAEGDecay2Time(7) As CustomKnob
+    Private FMAEGReleaseTime(7) As CustomKnob
+    Private FMAEGAttackLevel(7) As CustomKnob
+    Private FMAEGDecay1Level(7) As CustomKnob
+    Private FMAEGDecay2Level(7) As CustomKnob
+    Private FMAEGReleaseLevel(7) As CustomKnob
+    Private XA(7) As ComboBox
+    Private ElGroup(7) As ComboBox
+    Private ElWFNo(7) As Label
+    Private ElCat(7) As Label
+    Private ElSubCat(7) As Label
+    Private ElName(7) As Button
+    Private VLimit(7) As RangeBar
+    Private NLimit(7) As RangeBar
+    Private ElConnectFx(7) As ComboBox
+    Private ElLevel(7) As CustomKnob
+    Private ElCoarse(7) As CustomKnob
+    Private ElFine(7) As CustomKnob
+    Private ElSw(7) As CheckBox
+    Private ElSelect(7) As RadioButton
+    Private EGSelect(2) As RadioButton
+    Private PEGHoldTime(7) As CustomKnob
+    Private PEGAttackTime(7) As CustomKnob
+    Private PEGDecay1Time(7) As CustomKnob
+    Private PEGDecay2Time(7) As CustomKnob
+    Private PEGReleaseTime(7) As CustomKnob
+    Private PEGHoldLevel(7) As CustomKnob
+    Private PEGAttackLevel(7) As CustomKnob
+    Private PEGDecay1Level(7) As CustomKnob
+    Private PEGDecay2Level(7) As CustomKnob
+    Private PEGReleaseLevel(7) As CustomKnob
+    Private PEGDepth(7) As CustomKnob
+    Private FEGHoldTime(7) As CustomKnob
+    Private FEGAttackTime(7) As CustomKnob
+    Private FEGDecay1Time(7) As CustomKnob
+    Private FEGDecay2Time(7) As CustomKnob
+    Private FEGReleaseTime(7) As CustomKnob
+    Private FEGHoldLevel(7) As CustomKnob
+    Private FEGAttackLevel(7) As CustomKnob
+    Private FEGDecay1Level(7) As CustomKnob
+    Private FEGDecay2Level(7) As CustomKnob
+    Private FEGReleaseLevel(7) As CustomKnob
+    Private FEGDepth(7) As CustomKnob
+    Private FType(7) As ComboBox
+    Private Cutoff(7) As CustomKnob
+    Private CutoffVSens(7) As CustomKnob
+    Private HPFCutoff(7) As CustomKnob
+    Private Distance(7) As CustomKnob
+    Private Resonance(7) As CustomKnob
+    Private ResoVSens(7) As CustomKnob
+    Private FGain(7) As CustomKnob
+    Private AEGAttackTime(7) As CustomKnob
+    Private AEGDecay1Time(7) As CustomKnob
+    Private AEGDecay2Time(7) As CustomKnob
+    Private AEGReleaseTime(7) As CustomKnob
+    Private AEGInitialLevel(7) As CustomKnob
+    Private AEGAttackLevel(7) As CustomKnob
+    Private AEGDecay1Level(7) As CustomKnob
+    Private AEGDecay2Level(7) As CustomKnob
+    Private ElLFOWave(7) As ComboBox
+    Private ElLFOSpeed(7) As CustomKnob
+    Private ElLFOExSpeed(7) As CustomKnob
+    Private ElLFODelayTime(7) As CustomKnob
+    Private ElLFOFadeIn(7) As CustomKnob
+    Private ElLFOKeyOnReset(7) As ComboBox
+    Private ElLFOPMD(7) As CustomKnob
+    Private ElLFOFMD(7) As CustomKnob
+    Private ElLFOAMD(7) As CustomKnob
+    Private ElEQType(7) As ComboBox
+    Private ElEQQ(7) As CustomKnob
+    Private ElEQ1Freq(7) As CustomKnob
+    Private ElEQ1Gain(7) As CustomKnob
+    Private ElEQ2Freq(7) As CustomKnob
+    Private ElEQ2Gain(7) As CustomKnob
+    Private LFOPhaseOffset(7) As ComboBox
+    Private LFODest1DepthRatio(7) As CustomKnob
+    Private LFODest2DepthRatio(7) As CustomKnob
+    Private LFODest3DepthRatio(7) As CustomKnob
+    Private OpLFO2PMD(7) As CustomKnob
+    Private OpLFO2AMD(7) As CustomKnob
+    Private Cno(15) As ELabel
+    Private Source(15) As EComboBox
+    Private lastSource(15) As Integer
+    Private Destination(15) As EComboBox
+    Private lastDestination(15) As Integer
+    Private Curve(15) As EComboBox
+    Private Polarity(15) As EComboBox
+    Private Param1(15) As ENumericUpDown
+    Private Param2(15) As ENumericUpDown
+    Private Ratio(15) As ENumericUpDown
+    Private shouldNoteOnOff(15) As Boolean
+    Private ANumUpDown(23) As CustomKnob
+    Private BNumUpDown(23) As CustomKnob
+    Private RevNumUpDown(23) As CustomKnob
+    Private VarNumUpDown(23) As CustomKnob
+    Private MfxNumUpDown(23) As CustomKnob
+
     ''' <summary>
     ''' components starts as Nothing on each new instance. It is the IContainer field used by the
     ''' Windows Forms designer pattern.
@@ -216,4 +343,8 @@ Partial Public Class Form2
     Private lastDrumKey As Integer
     Public AWMEl As String
     Public AWMWFNumber As Integer
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
 End Class

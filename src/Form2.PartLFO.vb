@@ -353,4 +353,138 @@ Partial Public Class Form2
         f1.PutSysParam(&H31, &H40 + PartNo, &H8, bytes, 1)
         f1.PutSysParamMem(PartNo, &H31, &H40 + PartNo, &H8, bytes, 1)
     End Sub
+
+    Private Sub LFOPhase_SelectedIndexChanged(sender As ComboBox, e As EventArgs)
+        ' Only the first one or two bytes of PutData are sent, as set by the count in the last
+        ' argument.
+        Dim PutData(2) As Byte
+        'For Montage
+        PutData(0) = sender.SelectedIndex
+        ' Every change is sent to the instrument and written to the local dump at the same
+        ' address, so a later redraw shows the edited value.
+        f1.PutSysParam(&H31, &H40 + PartNo, 0, PutData, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H40 + PartNo, 0, PutData, 1)
+    End Sub
+
+    Private Sub LFODist1_SelectedIndexChanged(sender As ComboBox, e As EventArgs)
+        Dim PutData(2) As Byte
+        Dim val As Integer
+        val = sender.SelectedIndex
+        'For Montage
+        If val >= 24 Then
+            If val < 48 Then
+                val += 8
+            Else
+                val += 16
+            End If
+        End If
+        PutData(0) = val
+        f1.PutSysParam(&H31, &H40 + PartNo, 11, PutData, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H40 + PartNo, 11, PutData, 1)
+    End Sub
+
+    Private Sub LFODist2_SelectedIndexChanged(sender As ComboBox, e As EventArgs)
+        Dim PutData(2) As Byte
+        Dim val As Integer
+        val = sender.SelectedIndex
+        'For Montage
+        If val >= 24 Then
+            If val < 48 Then
+                val += 8
+            Else
+                val += 16
+            End If
+        End If
+        PutData(0) = val
+        f1.PutSysParam(&H31, &H40 + PartNo, 14, PutData, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H40 + PartNo, 14, PutData, 1)
+    End Sub
+
+    Private Sub LFODist3_SelectedIndexChanged(sender As ComboBox, e As EventArgs)
+        Dim PutData(2) As Byte
+        Dim val As Integer
+        val = sender.SelectedIndex
+        'For Montage
+        If val >= 24 Then
+            If val < 48 Then
+                val += 8
+            Else
+                val += 16
+            End If
+        End If
+        PutData(0) = val
+        f1.PutSysParam(&H31, &H40 + PartNo, 17, PutData, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H40 + PartNo, 17, PutData, 1)
+    End Sub
+
+    Private Sub LFODepth1_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
+        Dim PutData(2) As Byte
+        'For Montage
+        PutData(0) = e.Value
+        f1.PutSysParam(&H31, &H40 + PartNo, 12, PutData, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H40 + PartNo, 12, PutData, 1)
+    End Sub
+
+    Private Sub LFODepth2_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
+        Dim PutData(2) As Byte
+        'For Montage
+        PutData(0) = e.Value
+        f1.PutSysParam(&H31, &H40 + PartNo, 15, PutData, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H40 + PartNo, 15, PutData, 1)
+    End Sub
+
+    Private Sub LFODepth3_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
+        Dim PutData(2) As Byte
+        'For Montage
+        PutData(0) = e.Value
+        f1.PutSysParam(&H31, &H40 + PartNo, 18, PutData, 1)
+        f1.PutSysParamMem(PartNo, &H31, &H40 + PartNo, 18, PutData, 1)
+    End Sub
+
+    Private Sub LFOPhaseOffset_SelectedIndexChanged(sender As ComboBox, e As EventArgs)
+        Dim Idx As Integer
+
+        Dim PutData(2) As Byte
+        Idx = Array.IndexOf(LFOPhaseOffset, sender)
+        'For Montage
+        PutData(0) = sender.SelectedIndex
+        ' The address byte is 16 times the operator index plus the part, so operator 2 of part 3
+        ' gives 35. Idx is the sender's position in the array, and Array.IndexOf returns -1 for a
+        ' sender that is not in it.
+        f1.PutSysParam(&H42, 16 * Idx + PartNo, 66, PutData, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * Idx + PartNo, 66, PutData, 1)
+    End Sub
+
+    Private Sub LFODest1DepthRatio_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
+        Dim Idx As Integer
+
+        Dim PutData(2) As Byte
+        Idx = Array.IndexOf(LFODest1DepthRatio, sender)
+        'For Montage
+        PutData(0) = e.Value
+        f1.PutSysParam(&H42, 16 * Idx + PartNo, 67, PutData, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * Idx + PartNo, 67, PutData, 1)
+    End Sub
+
+    Private Sub LFODest2DepthRatio_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
+        Dim Idx As Integer
+
+        Dim PutData(2) As Byte
+        Idx = Array.IndexOf(LFODest2DepthRatio, sender)
+        'For Montage
+        PutData(0) = e.Value
+        f1.PutSysParam(&H42, 16 * Idx + PartNo, 68, PutData, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * Idx + PartNo, 68, PutData, 1)
+    End Sub
+
+    Private Sub LFODest3DepthRatio_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
+        Dim Idx As Integer
+
+        Dim PutData(2) As Byte
+        Idx = Array.IndexOf(LFODest3DepthRatio, sender)
+        'For Montage
+        PutData(0) = e.Value
+        f1.PutSysParam(&H42, 16 * Idx + PartNo, 69, PutData, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * Idx + PartNo, 69, PutData, 1)
+    End Sub
 End Class

@@ -1,3 +1,5 @@
+Imports System.Drawing.Drawing2D
+
 Partial Public Class Form2
     Inherits System.Windows.Forms.Form
 
@@ -656,5 +658,80 @@ Partial Public Class Form2
         DashPen.Dispose()
         GridPen.Dispose()
 
+    End Sub
+
+    '---------------------------------------------------PEG---------------------------------------------------------
+
+    Private Sub PEGGraph(ByVal el As Integer)
+        '-----------------------------------------------------------------------------------------------------------------------エンベロープ表示
+        Dim sd As Byte() = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H41, &H0, &H0}
+        sd(8) = &H41
+        ' The header is matched with byte 8 as block and byte 9 as 16 × element + part. For
+        ' element 2 of part 3 that is 35.
+        sd(9) = CByte(16 * el + PartNo)
+        Dim adr As Integer
+        ' The search is bounded by RecvLenP, the byte count actually received, rather than by the
+        ' buffer size.
+        adr = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, sd, 11, 0)    'データダンプでエレメントが出てくる先頭位置を探す
+        ' This skips the 11 header bytes, so the offsets below count from the first data byte.
+        adr += 11
+
+        Dim rate1 As Integer = f1.DumpP(PartNo)(adr + 81)                       'Peg各数値の取得
+        Dim rate2 As Integer = f1.DumpP(PartNo)(adr + 82)
+        Dim rate3 As Integer = f1.DumpP(PartNo)(adr + 83)
+        Dim rate4 As Integer = f1.DumpP(PartNo)(adr + 84)
+        Dim rate5 As Integer = f1.DumpP(PartNo)(adr + 85)
+        ' Each level is two 7-bit bytes, high × 128 + low, stored with a +128 bias. Bytes 1,0 give
+        ' 0, bytes 0,0 give −128 and bytes 1,127 give 127.
+        Dim lev1 As Integer = f1.DumpP(PartNo)(adr + 86) * 128 + f1.DumpP(PartNo)(adr + 87) - 128
+        Dim lev2 As Integer = f1.DumpP(PartNo)(adr + 88) * 128 + f1.DumpP(PartNo)(adr + 89) - 128
+        Dim lev3 As Integer = f1.DumpP(PartNo)(adr + 90) * 128 + f1.DumpP(PartNo)(adr + 91) - 128
+        Dim lev4 As Integer = f1.DumpP(PartNo)(adr + 92) * 128 + f1.DumpP(PartNo)(adr + 93) - 128
+        Dim lev5 As Integer = f1.DumpP(PartNo)(adr + 94) * 128 + f1.DumpP(PartNo)(adr + 95) - 128
+        Dim bmp As New Bitmap(400, 200)
+        Dim g As Graphics = Graphics.FromImage(bmp)
+        g.SmoothingMode = SmoothingMode.AntiAlias
+        g.PixelOffsetMode = PixelOffsetMode.HighQuality
+        Dim p As New Pen(Color.LightGreen, 4)
+        Dim cp As New Pen(Color.LightGreen, 4)
+        cp.DashStyle = Drawing2D.DashStyle.Dot
+        Dim pa As New Pen(Color.Gray, 2)
+        g.Clear(Color.FromArgb(255, 64, 0, 0))      '全体の背景色
+        g.DrawLine(pa, 10, 10, 10, 190)             'y軸
+        g.DrawLine(pa, 10, 100, 390, 100)            'x軸
+        Dim pnt(4) As Point                         '通常表示
+        ' With rx = 0.5, four rates of at most 127 plus the 80 gap and a fifth rate reach x = 10 +
+        ' 715 × 0.5 ≈ 367, inside the 400-pixel bitmap.
+        Dim rx As Single = 0.5
+        ' With ry = 0.7, level 127 lands near y = 11 and level −128 near y = 190, the ends of the
+        ' drawn y axis. Level 0 sits on the x axis at y = 100.
+        Dim ry As Single = 0.7
+        pnt(0) = New Point(10, CInt(100 - lev1 * ry))
+        pnt(1) = New Point(CInt(10 + rate1 * rx), CInt(100 - lev1 * ry))
+        ' Each x is the running sum of the earlier rates, so a rate of 0 puts two points on the
+        ' same x.
+        pnt(2) = New Point(CInt(10 + (rate1 + rate2) * rx), CInt(100 - lev2 * ry))
+        pnt(3) = New Point(CInt(10 + (rate1 + rate2 + rate3) * rx), CInt(100 - lev3 * ry))
+        pnt(4) = New Point(CInt(10 + (rate1 + rate2 + rate3 + rate4) * rx), CInt(100 - lev4 * ry))
+        ' A fixed gap of 80 rate units (40 px), drawn dotted, holds level 4 before the fifth rate
+        ' runs to level 5.
+        Dim pnt1 As New Point(CInt(10 + (rate1 + rate2 + rate3 + rate4 + 80) * rx), CInt(100 - lev4 * ry))
+        Dim pnt2 As New Point(CInt(10 + (rate1 + rate2 + rate3 + rate4 + 80 + rate5) * rx), CInt(100 - lev5 * ry))
+        g.DrawLines(p, pnt)
+        g.DrawLine(cp, pnt(4), pnt1)
+        g.DrawLine(p, pnt1, pnt2)
+        For i As Integer = 0 To 4
+            g.DrawEllipse(Pens.Yellow, pnt(i).X - 3, pnt(i).Y - 3, 5, 5)
+        Next
+        g.DrawEllipse(Pens.Yellow, pnt1.X - 3, pnt1.Y - 3, 5, 5)
+        g.DrawEllipse(Pens.Yellow, pnt2.X - 3, pnt2.Y - 3, 5, 5)
+        ' The bitmap is handed to the canvas and left undisposed here, because the PictureBox
+        ' keeps drawing from it. Only the Graphics object and the pens are released.
+        EGCanvas.Image?.Dispose()
+        EGCanvas.Image = bmp
+        g.Dispose()
+        p.Dispose()
+        cp.Dispose()
+        pa.Dispose()
     End Sub
 End Class

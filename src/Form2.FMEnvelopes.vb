@@ -591,4 +591,5 @@ Partial Public Class Form2
         penc.Dispose()
         pen2.Dispose()
     End Sub
+
 End Class

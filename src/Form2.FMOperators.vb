@@ -3,19 +3,6 @@ Imports System.Resources
 Partial Public Class Form2
     Inherits System.Windows.Forms.Form
 
-    Private Sub ArpGateTimeRate_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
-        Dim i As Integer = Array.IndexOf(ArpGateTimeRate, sender)
-        Dim b(2) As Byte
-        ' The value goes out as two 7-bit data bytes, high part first. For example, 300 is sent as
-        ' 2 and 44 (2*128+44).
-        b(0) = Int(e.Value / &H80)
-        b(1) = e.Value Mod &H80
-        ' Successive knobs sit 4 bytes apart starting at offset 38, so the sender has to be an
-        ' element of ArpGateTimeRate.
-        f1.PutSysParam(&H31, &H60 + PartNo, 38 + 4 * i, b, 2)
-        f1.PutSysParamMem(PartNo, &H31, &H60 + PartNo, 38 + 4 * i, b, 2)
-    End Sub
-
     Private Sub DispFMAll()
         Dim i As Integer
         Dim BufAddr As Integer

@@ -2,6 +2,36 @@ Imports System.Math
 Partial Public Class Form2
     Inherits System.Windows.Forms.Form
 
+
+    Private Sub DispAWMEdit()
+
+        Dim ReadFMCmd() As Byte = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H41, &H0, &H0}
+
+
+        ' The panels are cleared before the early exits, so non-AWM or unselected parts leave no
+        ' stale buttons.
+        AWMEditPanel2.Controls.ClearAndDispose()
+        AWMEditPanel3.Controls.ClearAndDispose()
+        AWMEditPanel4.Controls.ClearAndDispose()
+        AWMEditPanel5.Controls.ClearAndDispose()
+        AWMEditPanel6.Controls.ClearAndDispose()
+
+        If PartNo = -1 Then Exit Sub
+
+        If PartType <> "AWM" Then Exit Sub
+
+        For i = 0 To 2
+            EGSelect(i) = New RadioButton()
+            AWMEditPanel2.Controls.Add(EGSelect(i), 0, i)
+            AddHandler EGSelect(i).Click, AddressOf ElEGSelect_Click
+        Next
+        EGSelect(2).Checked = True
+
+        ElSelect(0).Checked = True
+        ElSelect(0).PerformClick()
+
+    End Sub
+
     ''' <summary>
     ''' Rebuilds the editor for the checked element and envelope. Panels 3 and 4 get the chosen
     ''' envelope, plus the filter when FEG is picked. Panels 5 and 6 are always rebuilt for the LFO

@@ -2,40 +2,6 @@ Partial Public Class Form2
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub LCS_ValueChanged(sender As Object, e As EventArgs)
-
-        ' The message is 11 bytes. Bytes 6 to 8 carry the parameter address from the knob and byte
-        ' 9 the value, so the length passed to the send must stay 11.
-        Dim LCSA() As Byte = {&HF0, &H43, &H10, &H7F, &H1C, ProductId, &H38, &H0, &H0, &H0, &HF7} 'LCS_1 Temp Edit buffer
-        Dim LCSA2() As Byte = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H38, &H0, &H0}
-        Dim RecvP, off, max As Integer
-        Dim i As Integer
-        ' The read of i is never used below. Address and value come from the sender's late-bound
-        ' members.
-        i = CInt(sender.index)
-        LCSA(6) = CByte(sender.Ah)
-        LCSA(7) = CByte(sender.Am)
-        LCSA(8) = CByte(sender.Al)
-        ' The same value plus 7 is sent and stored, so the instrument and the dump always agree. A
-        ' knob value of 0 becomes byte 7, and 120 becomes 127.
-        LCSA(9) = CByte(sender.value + 7)
-        LCSA(10) = &HF7
-        ' Only the send depends on Online. The dump below is updated either way, so offline edits
-        ' are kept.
-        If Online = 1 Then
-            Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, LCSA, 11)
-        End If
-        ' The search pattern ends in low address 0, so it finds the start of the block that holds
-        ' this parameter, not the parameter itself.
-        LCSA2(8) = CByte(sender.Ah)
-        LCSA2(9) = CByte(sender.am)
-        LCSA2(10) = 0
-        ' The 11 bytes of the block header are skipped before the low address is added. For Al = 5
-        ' the byte at off + 16 is written.
-        off = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, LCSA2, 11, 0)
-        f1.DumpP(PartNo)(CInt(off + 11 + sender.al)) = CByte(sender.value + 7)
-    End Sub
-
     ''' <summary>
     ''' Rebuilds every drum key control from the part's dump. Each value is set before its handler
     ''' is attached, so loading a key sends nothing to the instrument.
