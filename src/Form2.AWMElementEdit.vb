@@ -2,12 +2,7 @@ Imports System.Math
 Partial Public Class Form2
     Inherits System.Windows.Forms.Form
 
-
     Private Sub DispAWMEdit()
-
-        Dim ReadFMCmd() As Byte = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H41, &H0, &H0}
-
-
         ' The panels are cleared before the early exits, so non-AWM or unselected parts leave no
         ' stale buttons.
         AWMEditPanel2.Controls.ClearAndDispose()

@@ -15,12 +15,12 @@ Partial Public Class Form2
         ' The array holds three bytes, but only the count given as the last argument (1 or 2) is
         ' sent and stored.
         Dim sd(2) As Byte
-        sd(0) = CByte(sender.SelectedIndex)
+        sd(0) = sender.SelectedIndex
         ' The value goes to the instrument first and is then written into the local dump at the
         ' same address, so later redraws read it back. The offset matches the dump position after
         ' the header: the EQ type written at 50 is read back at adr + 50.
-        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 58, sd, 1)
-        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 58, sd, 1)
+        f1.PutSysParam(&H42, 16 * el + PartNo, 58, sd, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * el + PartNo, 58, sd, 1)
     End Sub
 
     Private Sub ElLFOSpeed_ValueChanged(ByVal sender As CustomKnob, ByVal e As CustomKnobEventArgs)
@@ -29,9 +29,9 @@ Partial Public Class Form2
             If ElSelect(el).Checked Then Exit For
         Next
         Dim sd(2) As Byte
-        sd(0) = CByte(e.Value)
-        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 61, sd, 1)
-        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 61, sd, 1)
+        sd(0) = e.Value
+        f1.PutSysParam(&H42, 16 * el + PartNo, 61, sd, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * el + PartNo, 61, sd, 1)
     End Sub
 
     Private Sub IsElLFOExOn_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
@@ -41,9 +41,9 @@ Partial Public Class Form2
         Next
         Dim sd(2) As Byte
         ' CheckState converts to 0 for unchecked and 1 for checked.
-        sd(0) = CByte(sender.CheckState)
-        f1.PutSysParam(&H41, CByte(16 * el + PartNo), 31, sd, 1)
-        f1.PutSysParamMem(PartNo, &H41, CByte(16 * el + PartNo), 31, sd, 1)
+        sd(0) = sender.CheckState
+        f1.PutSysParam(&H41, 16 * el + PartNo, 31, sd, 1)
+        f1.PutSysParamMem(PartNo, &H41, 16 * el + PartNo, 31, sd, 1)
     End Sub
 
     Private Sub ElLFOExSpeed_ValueChanged(ByVal sender As CustomKnob, ByVal e As CustomKnobEventArgs)
@@ -54,10 +54,10 @@ Partial Public Class Form2
         Dim sd(2) As Byte
         ' A 14-bit value is split into two 7-bit bytes: 300 gives 2 and 44. The display code
         ' rebuilds it as high × 128 + low.
-        sd(0) = CByte(Int(e.Value / 128))
-        sd(1) = CByte(e.Value Mod 128)
-        f1.PutSysParam(&H41, CByte(16 * el + PartNo), 32, sd, 2)
-        f1.PutSysParamMem(PartNo, &H41, CByte(16 * el + PartNo), 32, sd, 2)
+        sd(0) = Int(e.Value / 128)
+        sd(1) = e.Value Mod 128
+        f1.PutSysParam(&H41, 16 * el + PartNo, 32, sd, 2)
+        f1.PutSysParamMem(PartNo, &H41, 16 * el + PartNo, 32, sd, 2)
     End Sub
 
     Private Sub ElLFODelayTime_ValueChanged(ByVal sender As CustomKnob, ByVal e As CustomKnobEventArgs)
@@ -66,9 +66,9 @@ Partial Public Class Form2
             If ElSelect(el).Checked Then Exit For
         Next
         Dim sd(2) As Byte
-        sd(0) = CByte(e.Value)
-        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 60, sd, 1)
-        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 60, sd, 1)
+        sd(0) = e.Value
+        f1.PutSysParam(&H42, 16 * el + PartNo, 60, sd, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * el + PartNo, 60, sd, 1)
     End Sub
 
     Private Sub ElLFOFadeIn_ValueChanged(ByVal sender As CustomKnob, ByVal e As CustomKnobEventArgs)
@@ -77,9 +77,9 @@ Partial Public Class Form2
             If ElSelect(el).Checked Then Exit For
         Next
         Dim sd(2) As Byte
-        sd(0) = CByte(e.Value)
-        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 65, sd, 1)
-        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 65, sd, 1)
+        sd(0) = e.Value
+        f1.PutSysParam(&H42, 16 * el + PartNo, 65, sd, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * el + PartNo, 65, sd, 1)
     End Sub
 
     Private Sub ElLFOKeyOnReset_SelectedIndexchanged(ByVal sender As ComboBox, ByVal e As EventArgs)
@@ -88,9 +88,9 @@ Partial Public Class Form2
             If ElSelect(el).Checked Then Exit For
         Next
         Dim sd(2) As Byte
-        sd(0) = CByte(sender.SelectedIndex)
-        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 59, sd, 1)
-        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 59, sd, 1)
+        sd(0) = sender.SelectedIndex
+        f1.PutSysParam(&H42, 16 * el + PartNo, 59, sd, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * el + PartNo, 59, sd, 1)
     End Sub
 
     Private Sub ElLFOPMD_ValueChanged(ByVal sender As CustomKnob, ByVal e As CustomKnobEventArgs)
@@ -99,9 +99,9 @@ Partial Public Class Form2
             If ElSelect(el).Checked Then Exit For
         Next
         Dim sd(2) As Byte
-        sd(0) = CByte(e.Value)
-        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 63, sd, 1)
-        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 63, sd, 1)
+        sd(0) = e.Value
+        f1.PutSysParam(&H42, 16 * el + PartNo, 63, sd, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * el + PartNo, 63, sd, 1)
     End Sub
 
     Private Sub ElLFOFMD_ValueChanged(ByVal sender As CustomKnob, ByVal e As CustomKnobEventArgs)
@@ -110,9 +110,9 @@ Partial Public Class Form2
             If ElSelect(el).Checked Then Exit For
         Next
         Dim sd(2) As Byte
-        sd(0) = CByte(e.Value)
-        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 64, sd, 1)
-        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 64, sd, 1)
+        sd(0) = e.Value
+        f1.PutSysParam(&H42, 16 * el + PartNo, 64, sd, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * el + PartNo, 64, sd, 1)
     End Sub
 
     Private Sub ElLFOAMD_ValueChanged(ByVal sender As CustomKnob, ByVal e As CustomKnobEventArgs)
@@ -121,9 +121,9 @@ Partial Public Class Form2
             If ElSelect(el).Checked Then Exit For
         Next
         Dim sd(2) As Byte
-        sd(0) = CByte(e.Value)
-        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 62, sd, 1)
-        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 62, sd, 1)
+        sd(0) = e.Value
+        f1.PutSysParam(&H42, 16 * el + PartNo, 62, sd, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * el + PartNo, 62, sd, 1)
     End Sub
 
     '---------------------------------------------------EQ---------------------------------------------------------
@@ -134,16 +134,16 @@ Partial Public Class Form2
             If ElSelect(el).Checked Then Exit For
         Next
         Dim sd(2) As Byte
-        sd(0) = CByte(sender.SelectedIndex)
-        Dim adr As Integer = f1.PutSysParam(&H42, CByte(16 * el + PartNo), 50, sd, 1)
-        adr = f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 50, sd, 1)
+        sd(0) = sender.SelectedIndex
+        f1.PutSysParam(&H42, 16 * el + PartNo, 50, sd, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * el + PartNo, 50, sd, 1)
 
         ' The EQ values sit in the 0x42 block of the element, not in the 0x41 block used for the
         ' element rows and the pitch envelope.
         Dim sd2 As Byte() = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H41, &H0, &H0}
         sd2(8) = &H42
-        sd2(9) = CByte(16 * el + PartNo)
-        adr = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, sd2, 11, 0)    'データダンプでエレメントが出てくる先頭位置を探す
+        sd2(9) = 16 * el + PartNo
+        Dim adr As Integer = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, sd2, 11, 0)    'データダンプでエレメントが出てくる先頭位置を探す
         adr += 11
 
         ' The whole EQ panel is rebuilt because the set of knobs depends on the type. A new
@@ -209,9 +209,9 @@ Partial Public Class Form2
             If ElSelect(el).Checked Then Exit For
         Next
         Dim sd(2) As Byte
-        sd(0) = CByte(e.Value)
-        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 51, sd, 1)
-        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 51, sd, 1)
+        sd(0) = e.Value
+        f1.PutSysParam(&H42, 16 * el + PartNo, 51, sd, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * el + PartNo, 51, sd, 1)
     End Sub
 
     Private Sub ElEQ1Freq_ValueChanged(ByVal sender As CustomKnob, ByVal e As CustomKnobEventArgs)
@@ -220,10 +220,10 @@ Partial Public Class Form2
             If ElSelect(el).Checked Then Exit For
         Next
         Dim sd(2) As Byte
-        sd(0) = CByte(Int(e.Value / 128))
-        sd(1) = CByte(e.Value Mod 128)
-        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 52, sd, 2)
-        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 52, sd, 2)
+        sd(0) = Int(e.Value / 128)
+        sd(1) = e.Value Mod 128
+        f1.PutSysParam(&H42, 16 * el + PartNo, 52, sd, 2)
+        f1.PutSysParamMem(PartNo, &H42, 16 * el + PartNo, 52, sd, 2)
     End Sub
 
     Private Sub ElEQ1Gain_ValueChanged(ByVal sender As CustomKnob, ByVal e As CustomKnobEventArgs)
@@ -232,9 +232,9 @@ Partial Public Class Form2
             If ElSelect(el).Checked Then Exit For
         Next
         Dim sd(2) As Byte
-        sd(0) = CByte(e.Value)
-        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 54, sd, 1)
-        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 54, sd, 1)
+        sd(0) = e.Value
+        f1.PutSysParam(&H42, 16 * el + PartNo, 54, sd, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * el + PartNo, 54, sd, 1)
     End Sub
 
     Private Sub ElEQ2Freq_ValueChanged(ByVal sender As CustomKnob, ByVal e As CustomKnobEventArgs)
@@ -243,10 +243,10 @@ Partial Public Class Form2
             If ElSelect(el).Checked Then Exit For
         Next
         Dim sd(2) As Byte
-        sd(0) = CByte(Int(e.Value / 128))
-        sd(1) = CByte(e.Value Mod 128)
-        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 55, sd, 2)
-        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 55, sd, 2)
+        sd(0) = Int(e.Value / 128)
+        sd(1) = e.Value Mod 128
+        f1.PutSysParam(&H42, 16 * el + PartNo, 55, sd, 2)
+        f1.PutSysParamMem(PartNo, &H42, 16 * el + PartNo, 55, sd, 2)
     End Sub
 
     Private Sub ElEQ2Gain_ValueChanged(ByVal sender As CustomKnob, ByVal e As CustomKnobEventArgs)
@@ -255,9 +255,9 @@ Partial Public Class Form2
             If ElSelect(el).Checked Then Exit For
         Next
         Dim sd(2) As Byte
-        sd(0) = CByte(e.Value)
-        f1.PutSysParam(&H42, CByte(16 * el + PartNo), 57, sd, 1)
-        f1.PutSysParamMem(PartNo, &H42, CByte(16 * el + PartNo), 57, sd, 1)
+        sd(0) = e.Value
+        f1.PutSysParam(&H42, 16 * el + PartNo, 57, sd, 1)
+        f1.PutSysParamMem(PartNo, &H42, 16 * el + PartNo, 57, sd, 1)
     End Sub
 
 End Class

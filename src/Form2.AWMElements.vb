@@ -21,7 +21,7 @@ Partial Public Class Form2
         For el As Integer = 0 To 7
             '-----------------------------------------------エレメント番号の取得-------------------------------------------------------
             sd(8) = &H41
-            sd(9) = CByte(16 * el + PartNo)
+            sd(9) = 16 * el + PartNo
             adr = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, sd, 11, 0)    'データダンプでエレメントが出てくる先頭位置を探す
             adr += 11
 
@@ -52,7 +52,7 @@ Partial Public Class Form2
             XA(el).DropDownStyle = ComboBoxStyle.DropDownList
             ' The byte is used as a list index, so it must be 0–7 for the eight entries, or
             ' SelectedIndex throws.
-            XA(el).SelectedIndex = f1.DumpP(PartNo)(CInt(adr + 12))
+            XA(el).SelectedIndex = f1.DumpP(PartNo)(adr + 12)
             AWMEditPanel1.Controls.Add(XA(el), 3, el)
             AddHandler XA(el).SelectedIndexChanged, AddressOf XA_SelectedIndexchanged
 
@@ -61,7 +61,7 @@ Partial Public Class Form2
             ElGroup(el).Items.AddRange(New Object() {"1", "2", "3", "4", "5", "6", "7", "8"})
             ElGroup(el).DropDownStyle = ComboBoxStyle.DropDownList
             ' The group byte is 0-based while the list shows "1"–"8".
-            ElGroup(el).SelectedIndex = f1.DumpP(PartNo)(CInt(adr + 2))
+            ElGroup(el).SelectedIndex = f1.DumpP(PartNo)(adr + 2)
             AWMEditPanel1.Controls.Add(ElGroup(el), 4, el)
             AddHandler ElGroup(el).SelectedIndexChanged, AddressOf ElGroup_SelectedIndexchanged
 
@@ -179,7 +179,7 @@ Partial Public Class Form2
         With f1
             Dim data(2) As Byte
             ' CheckState gives 0 for unchecked, 1 for checked and 2 for indeterminate.
-            data(0) = CByte(sender.CheckState)
+            data(0) = sender.CheckState
             ' The address is 16 * element + part, so with PartNo below 16, element 2 of part 3
             ' gives 35. The instrument gets the byte first, then the memory copy stores the same
             ' byte. Only the first byte of the three-byte array is sent (count 1).
@@ -192,9 +192,9 @@ Partial Public Class Form2
         Dim i As Integer = Array.IndexOf(XA, sender)
         With f1
             Dim data(2) As Byte
-            ' SelectedIndex is -1 when nothing is selected, and CByte then throws
-            ' OverflowException. Any value above 255 also throws.
-            data(0) = CByte(sender.SelectedIndex)
+            ' SelectedIndex is -1 when nothing is selected, and the conversion to Byte then
+            ' throws OverflowException. Any value above 255 also throws.
+            data(0) = sender.SelectedIndex
             .PutSysParam(&H41, 16 * i + PartNo, 12, data, 1)
             .PutSysParamMem(PartNo, &H41, 16 * i + PartNo, 12, data, 1)
         End With
@@ -204,7 +204,7 @@ Partial Public Class Form2
         Dim i As Integer = Array.IndexOf(ElGroup, sender)
         With f1
             Dim data(2) As Byte
-            data(0) = CByte(sender.SelectedIndex)
+            data(0) = sender.SelectedIndex
             .PutSysParam(&H41, 16 * i + PartNo, 2, data, 1)
             .PutSysParamMem(PartNo, &H41, 16 * i + PartNo, 2, data, 1)
         End With
@@ -214,7 +214,7 @@ Partial Public Class Form2
         Dim i As Integer = Array.IndexOf(VLimit, sender)
         With f1
             Dim data(2) As Byte
-            data(0) = CByte(e.Value1)
+            data(0) = e.Value1
             ' Velocity limits use offset 15 (low) and 16 (high). Note limits use 13 and 14.
             .PutSysParam(&H41, 16 * i + PartNo, 15, data, 1)
             .PutSysParamMem(PartNo, &H41, 16 * i + PartNo, 15, data, 1)
@@ -225,7 +225,7 @@ Partial Public Class Form2
         Dim i As Integer = Array.IndexOf(VLimit, sender)
         With f1
             Dim data(2) As Byte
-            data(0) = CByte(e.Value2)
+            data(0) = e.Value2
             .PutSysParam(&H41, 16 * i + PartNo, 16, data, 1)
             .PutSysParamMem(PartNo, &H41, 16 * i + PartNo, 16, data, 1)
         End With
@@ -235,7 +235,7 @@ Partial Public Class Form2
         Dim i As Integer = Array.IndexOf(NLimit, sender)
         With f1
             Dim data(2) As Byte
-            data(0) = CByte(e.Value1)
+            data(0) = e.Value1
             .PutSysParam(&H41, 16 * i + PartNo, 13, data, 1)
             .PutSysParamMem(PartNo, &H41, 16 * i + PartNo, 13, data, 1)
         End With
@@ -245,7 +245,7 @@ Partial Public Class Form2
         Dim i As Integer = Array.IndexOf(NLimit, sender)
         With f1
             Dim data(2) As Byte
-            data(0) = CByte(e.Value2)
+            data(0) = e.Value2
             .PutSysParam(&H41, 16 * i + PartNo, 14, data, 1)
             .PutSysParamMem(PartNo, &H41, 16 * i + PartNo, 14, data, 1)
         End With
@@ -255,7 +255,7 @@ Partial Public Class Form2
         Dim i As Integer = Array.IndexOf(ElConnectFx, sender)
         With f1
             Dim data(2) As Byte
-            data(0) = CByte(sender.SelectedIndex)
+            data(0) = sender.SelectedIndex
             .PutSysParam(&H41, 16 * i + PartNo, 23, data, 1)
             .PutSysParamMem(PartNo, &H41, 16 * i + PartNo, 23, data, 1)
         End With
@@ -265,7 +265,7 @@ Partial Public Class Form2
         Dim i As Integer = Array.IndexOf(ElCoarse, sender)
         With f1
             Dim data(2) As Byte
-            data(0) = CByte(e.Value)
+            data(0) = e.Value
             .PutSysParam(&H41, 16 * i + PartNo, 73, data, 1)
             .PutSysParamMem(PartNo, &H41, 16 * i + PartNo, 73, data, 1)
         End With
@@ -275,7 +275,7 @@ Partial Public Class Form2
         Dim i As Integer = Array.IndexOf(ElFine, sender)
         With f1
             Dim data(2) As Byte
-            data(0) = CByte(e.Value)
+            data(0) = e.Value
             .PutSysParam(&H41, 16 * i + PartNo, 74, data, 1)
             .PutSysParamMem(PartNo, &H41, 16 * i + PartNo, 74, data, 1)
         End With
@@ -285,7 +285,7 @@ Partial Public Class Form2
         Dim i As Integer = Array.IndexOf(ElLevel, sender)
         With f1
             Dim data(2) As Byte
-            data(0) = CByte(e.Value)
+            data(0) = e.Value
             .PutSysParam(&H41, 16 * i + PartNo, 40, data, 1)
             .PutSysParamMem(PartNo, &H41, 16 * i + PartNo, 40, data, 1)
         End With

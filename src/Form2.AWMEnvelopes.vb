@@ -13,8 +13,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        ' CByte throws OverflowException for a knob value outside 0 to 255.
-        d(0) = CByte(e.Value)
+        ' The conversion to Byte throws OverflowException for a knob value outside 0 to 255.
+        d(0) = e.Value
         ' 16 * c + PartNo puts the element in the high nibble and the part in the low nibble, so
         ' PartNo must stay 0 to 15. Element 2 of part 3 gives 35 (&H23).
         f1.PutSysParam(65, 16 * c + PartNo, 81, d, 1)                                    ' パラメータメモリ更新
@@ -30,7 +30,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(65, 16 * c + PartNo, 82, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 82, d, 1)                         ' パラメータメモリ更新
         PEGGraph(c)
@@ -42,7 +42,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(65, 16 * c + PartNo, 83, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 83, d, 1)                         ' パラメータメモリ更新
         PEGGraph(c)
@@ -54,7 +54,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(65, 16 * c + PartNo, 84, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 84, d, 1)                         ' パラメータメモリ更新
         PEGGraph(c)
@@ -66,7 +66,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(65, 16 * c + PartNo, 85, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 85, d, 1)                         ' パラメータメモリ更新
         PEGGraph(c)
@@ -79,9 +79,9 @@ Partial Public Class Form2
             If ElSelect(c).Checked = True Then Exit For
         Next
         ' Splits the value into two 7-bit data bytes, high first: 300 gives 2 and 44. Values from
-        ' 0 to 16383 keep both bytes below 128, and a negative value makes CByte throw.
-        d(0) = CByte(Int(e.Value / 128))
-        d(1) = CByte(e.Value Mod 128)
+        ' 0 to 16383 keep both bytes below 128, and a negative value makes the conversion to Byte throw.
+        d(0) = Int(e.Value / 128)
+        d(1) = e.Value Mod 128
         f1.PutSysParam(65, 16 * c + PartNo, 86, d, 2)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 86, d, 2)                         ' パラメータメモリ更新
         PEGGraph(c)
@@ -93,8 +93,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(Int(e.Value / 128))
-        d(1) = CByte(e.Value Mod 128)
+        d(0) = Int(e.Value / 128)
+        d(1) = e.Value Mod 128
         f1.PutSysParam(65, 16 * c + PartNo, 88, d, 2)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 88, d, 2)                         ' パラメータメモリ更新
         PEGGraph(c)
@@ -106,8 +106,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(Int(e.Value / 128))
-        d(1) = CByte(e.Value Mod 128)
+        d(0) = Int(e.Value / 128)
+        d(1) = e.Value Mod 128
         f1.PutSysParam(65, 16 * c + PartNo, 90, d, 2)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 90, d, 2)                         ' パラメータメモリ更新
         PEGGraph(c)
@@ -119,8 +119,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(Int(e.Value / 128))
-        d(1) = CByte(e.Value Mod 128)
+        d(0) = Int(e.Value / 128)
+        d(1) = e.Value Mod 128
         f1.PutSysParam(65, 16 * c + PartNo, 92, d, 2)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 92, d, 2)                         ' パラメータメモリ更新
         PEGGraph(c)
@@ -132,8 +132,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(Int(e.Value / 128))
-        d(1) = CByte(e.Value Mod 128)
+        d(0) = Int(e.Value / 128)
+        d(1) = e.Value Mod 128
         f1.PutSysParam(65, 16 * c + PartNo, 94, d, 2)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 94, d, 2)                         ' パラメータメモリ更新
         PEGGraph(c)
@@ -145,7 +145,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(65, 16 * c + PartNo, 96, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 96, d, 1)                         ' パラメータメモリ更新
     End Sub
@@ -156,7 +156,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(66, 16 * c + PartNo, 14, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 14, d, 1)                         ' パラメータメモリ更新
         FEGGraph(c)
@@ -168,7 +168,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(66, 16 * c + PartNo, 15, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 15, d, 1)                         ' パラメータメモリ更新
         FEGGraph(c)
@@ -180,7 +180,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(66, 16 * c + PartNo, 16, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 16, d, 1)                         ' パラメータメモリ更新
         FEGGraph(c)
@@ -192,7 +192,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(66, 16 * c + PartNo, 17, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 17, d, 1)                         ' パラメータメモリ更新
         FEGGraph(c)
@@ -204,7 +204,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(66, 16 * c + PartNo, 18, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 18, d, 1)                         ' パラメータメモリ更新
         FEGGraph(c)
@@ -216,8 +216,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(Int(e.Value / 128))
-        d(1) = CByte(e.Value Mod 128)
+        d(0) = Int(e.Value / 128)
+        d(1) = e.Value Mod 128
         f1.PutSysParam(66, 16 * c + PartNo, 19, d, 2)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 19, d, 2)                         ' パラメータメモリ更新
         FEGGraph(c)
@@ -229,8 +229,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(Int(e.Value / 128))
-        d(1) = CByte(e.Value Mod 128)
+        d(0) = Int(e.Value / 128)
+        d(1) = e.Value Mod 128
         f1.PutSysParam(66, 16 * c + PartNo, 21, d, 2)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 21, d, 2)                         ' パラメータメモリ更新
         FEGGraph(c)
@@ -242,8 +242,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(Int(e.Value / 128))
-        d(1) = CByte(e.Value Mod 128)
+        d(0) = Int(e.Value / 128)
+        d(1) = e.Value Mod 128
         f1.PutSysParam(66, 16 * c + PartNo, 23, d, 2)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 23, d, 2)                         ' パラメータメモリ更新
         FEGGraph(c)
@@ -255,8 +255,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(Int(e.Value / 128))
-        d(1) = CByte(e.Value Mod 128)
+        d(0) = Int(e.Value / 128)
+        d(1) = e.Value Mod 128
         f1.PutSysParam(66, 16 * c + PartNo, 25, d, 2)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 25, d, 2)                         ' パラメータメモリ更新
         FEGGraph(c)
@@ -268,8 +268,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(Int(e.Value / 128))
-        d(1) = CByte(e.Value Mod 128)
+        d(0) = Int(e.Value / 128)
+        d(1) = e.Value Mod 128
         f1.PutSysParam(66, 16 * c + PartNo, 27, d, 2)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 27, d, 2)                         ' パラメータメモリ更新
         FEGGraph(c)
@@ -281,7 +281,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         ' FEGGraph reads nothing past offset 28, so a change at 29 needs no redraw.
         f1.PutSysParam(66, 16 * c + PartNo, 29, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 29, d, 1)                         ' パラメータメモリ更新
@@ -293,8 +293,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        ' SelectedIndex is -1 when nothing is selected, and CByte(-1) throws.
-        d(0) = CByte(sender.SelectedIndex)
+        ' SelectedIndex is -1 when nothing is selected, and -1 does not convert to a Byte.
+        d(0) = sender.SelectedIndex
         f1.PutSysParam(66, 16 * c + PartNo, 0, d, 1)
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 0, d, 1)
     End Sub
@@ -305,8 +305,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(Int(e.Value / 128))
-        d(1) = CByte(e.Value Mod 128)
+        d(0) = Int(e.Value / 128)
+        d(1) = e.Value Mod 128
         ' Filter settings are not part of the drawn envelope, so no FEGGraph call follows.
         f1.PutSysParam(66, 16 * c + PartNo, 1, d, 2)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 1, d, 2)                         ' パラメータメモリ更新
@@ -318,8 +318,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(Int(e.Value / 128))
-        d(1) = CByte(e.Value Mod 128)
+        d(0) = Int(e.Value / 128)
+        d(1) = e.Value Mod 128
         f1.PutSysParam(66, 16 * c + PartNo, 7, d, 2)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 7, d, 2)                         ' パラメータメモリ更新
     End Sub
@@ -330,7 +330,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(66, 16 * c + PartNo, 5, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 5, d, 1)                         ' パラメータメモリ更新
     End Sub
@@ -341,8 +341,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(Int(e.Value / 128))
-        d(1) = CByte(e.Value Mod 128)
+        d(0) = Int(e.Value / 128)
+        d(1) = e.Value Mod 128
         f1.PutSysParam(66, 16 * c + PartNo, 12, d, 2)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 12, d, 2)                         ' パラメータメモリ更新
     End Sub
@@ -353,7 +353,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(66, 16 * c + PartNo, 3, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 3, d, 1)                         ' パラメータメモリ更新
     End Sub
@@ -364,8 +364,8 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(Int(e.Value / 128))
-        d(1) = CByte(e.Value Mod 128)
+        d(0) = Int(e.Value / 128)
+        d(1) = e.Value Mod 128
         f1.PutSysParam(66, 16 * c + PartNo, 10, d, 2)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 10, d, 2)                         ' パラメータメモリ更新
     End Sub
@@ -376,7 +376,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(66, 16 * c + PartNo, 6, d, 1)                                    ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 66, 16 * c + PartNo, 6, d, 1)                         ' パラメータメモリ更新
     End Sub
@@ -387,7 +387,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(65, 16 * c + PartNo, 45, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 45, d, 1)                         ' パラメータメモリ更新
         AEGGraph(c)
@@ -399,7 +399,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(65, 16 * c + PartNo, 46, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 46, d, 1)                         ' パラメータメモリ更新
         AEGGraph(c)
@@ -411,7 +411,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(65, 16 * c + PartNo, 47, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 47, d, 1)                         ' パラメータメモリ更新
         AEGGraph(c)
@@ -423,7 +423,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(65, 16 * c + PartNo, 49, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 49, d, 1)                         ' パラメータメモリ更新
         AEGGraph(c)
@@ -435,7 +435,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(65, 16 * c + PartNo, 50, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 50, d, 1)                         ' パラメータメモリ更新
         AEGGraph(c)
@@ -447,7 +447,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(65, 16 * c + PartNo, 51, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 51, d, 1)                         ' パラメータメモリ更新
         AEGGraph(c)
@@ -459,7 +459,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(65, 16 * c + PartNo, 52, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 52, d, 1)                         ' パラメータメモリ更新
         AEGGraph(c)
@@ -471,7 +471,7 @@ Partial Public Class Form2
         For c = 0 To 7
             If ElSelect(c).Checked = True Then Exit For
         Next
-        d(0) = CByte(e.Value)
+        d(0) = e.Value
         f1.PutSysParam(65, 16 * c + PartNo, 53, d, 1)                                   ' パラメータメモリ更新
         f1.PutSysParamMem(PartNo, 65, 16 * c + PartNo, 53, d, 1)                         ' パラメータメモリ更新
         AEGGraph(c)
@@ -499,7 +499,7 @@ Partial Public Class Form2
         MsgB(8) = &H41
         ' This is the same element and part byte the handlers send. The largest, element 7 of part
         ' 15, is 127, which is still a valid 7-bit data byte.
-        MsgB(9) = CByte(16 * el + PartNo)
+        MsgB(9) = 16 * el + PartNo
 
         ' Finds this element's 11-byte block header within the first RecvLenP bytes of the part's
         ' dump. After skipping the header, Pos + N is the byte for address N, so the offsets below
@@ -586,7 +586,7 @@ Partial Public Class Form2
 
         ' Overrides the &H41 set above so the search finds the filter block instead.
         MsgB(8) = &H42
-        MsgB(9) = CByte(16 * el + PartNo)
+        MsgB(9) = 16 * el + PartNo
 
         Dim Pos As Integer = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, MsgB, 11, 0)
         Pos += 11
@@ -602,11 +602,11 @@ Partial Public Class Form2
         ' Each level is two 7-bit bytes joined and shifted so that 128 means zero. Bytes 1 and 100
         ' give 228 - 128 = 100, drawn at y = 100 - 100 * 0.7 = 30. Bytes 1 and 0 give 0, which
         ' lands on the centre line.
-        Dim Level As Integer = CInt(f1.DumpP(PartNo)(Pos + 19) * 128 + f1.DumpP(PartNo)(Pos + 20)) - 128
-        Dim ALevel As Integer = CInt(f1.DumpP(PartNo)(Pos + 21) * 128 + f1.DumpP(PartNo)(Pos + 22)) - 128
-        Dim d1Level As Integer = CInt(f1.DumpP(PartNo)(Pos + 23) * 128 + f1.DumpP(PartNo)(Pos + 24)) - 128
-        Dim d2Level As Integer = CInt(f1.DumpP(PartNo)(Pos + 25) * 128 + f1.DumpP(PartNo)(Pos + 26)) - 128
-        Dim rLevel As Integer = CInt(f1.DumpP(PartNo)(Pos + 27) * 128 + f1.DumpP(PartNo)(Pos + 28)) - 128
+        Dim Level As Integer = f1.DumpP(PartNo)(Pos + 19) * 128 + f1.DumpP(PartNo)(Pos + 20) - 128
+        Dim ALevel As Integer = f1.DumpP(PartNo)(Pos + 21) * 128 + f1.DumpP(PartNo)(Pos + 22) - 128
+        Dim d1Level As Integer = f1.DumpP(PartNo)(Pos + 23) * 128 + f1.DumpP(PartNo)(Pos + 24) - 128
+        Dim d2Level As Integer = f1.DumpP(PartNo)(Pos + 25) * 128 + f1.DumpP(PartNo)(Pos + 26) - 128
+        Dim rLevel As Integer = f1.DumpP(PartNo)(Pos + 27) * 128 + f1.DumpP(PartNo)(Pos + 28) - 128
 
         Dim img1 As New Bitmap(400, 200)
         Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(img1)
@@ -668,7 +668,7 @@ Partial Public Class Form2
         sd(8) = &H41
         ' The header is matched with byte 8 as block and byte 9 as 16 × element + part. For
         ' element 2 of part 3 that is 35.
-        sd(9) = CByte(16 * el + PartNo)
+        sd(9) = 16 * el + PartNo
         Dim adr As Integer
         ' The search is bounded by RecvLenP, the byte count actually received, rather than by the
         ' buffer size.
@@ -706,17 +706,17 @@ Partial Public Class Form2
         ' With ry = 0.7, level 127 lands near y = 11 and level −128 near y = 190, the ends of the
         ' drawn y axis. Level 0 sits on the x axis at y = 100.
         Dim ry As Single = 0.7
-        pnt(0) = New Point(10, CInt(100 - lev1 * ry))
-        pnt(1) = New Point(CInt(10 + rate1 * rx), CInt(100 - lev1 * ry))
+        pnt(0) = New Point(10, 100 - lev1 * ry)
+        pnt(1) = New Point(10 + rate1 * rx, 100 - lev1 * ry)
         ' Each x is the running sum of the earlier rates, so a rate of 0 puts two points on the
         ' same x.
-        pnt(2) = New Point(CInt(10 + (rate1 + rate2) * rx), CInt(100 - lev2 * ry))
-        pnt(3) = New Point(CInt(10 + (rate1 + rate2 + rate3) * rx), CInt(100 - lev3 * ry))
-        pnt(4) = New Point(CInt(10 + (rate1 + rate2 + rate3 + rate4) * rx), CInt(100 - lev4 * ry))
+        pnt(2) = New Point(10 + (rate1 + rate2) * rx, 100 - lev2 * ry)
+        pnt(3) = New Point(10 + (rate1 + rate2 + rate3) * rx, 100 - lev3 * ry)
+        pnt(4) = New Point(10 + (rate1 + rate2 + rate3 + rate4) * rx, 100 - lev4 * ry)
         ' A fixed gap of 80 rate units (40 px), drawn dotted, holds level 4 before the fifth rate
         ' runs to level 5.
-        Dim pnt1 As New Point(CInt(10 + (rate1 + rate2 + rate3 + rate4 + 80) * rx), CInt(100 - lev4 * ry))
-        Dim pnt2 As New Point(CInt(10 + (rate1 + rate2 + rate3 + rate4 + 80 + rate5) * rx), CInt(100 - lev5 * ry))
+        Dim pnt1 As New Point(10 + (rate1 + rate2 + rate3 + rate4 + 80) * rx, 100 - lev4 * ry)
+        Dim pnt2 As New Point(10 + (rate1 + rate2 + rate3 + rate4 + 80 + rate5) * rx, 100 - lev5 * ry)
         g.DrawLines(p, pnt)
         g.DrawLine(cp, pnt(4), pnt1)
         g.DrawLine(p, pnt1, pnt2)

@@ -53,12 +53,12 @@ Partial Class Form2
         Me.TabPage4 = NewPage("DrumEdit", DrumKeySw, DrumKeyNamePanel, DrumKeyParamPanel, DrumKeyLPPanel, DrumKeyEGPanel, DrumKeyEGCanvas, DrumKeyFPanel, DrumKeyEQPanel)
         Me.TabPage6 = NewPage("FMEdit", Panel1, FMEditPanel2, FMEditPanel1, FMEditPanel4, FMEditPanel5, FMEGCanvas, FMEditPanel3)
         Me.TabPage7 = NewPage("Arpeggio", ArpPanel1, ArpPanel2, ArpPanel3, ArpPanel4)
-        Me.SelectedTab = New TabControl With {.Dock = DockStyle.Fill}
-        Me.SelectedTab.TabPages.AddRange({General, ControlAssign, TabPage1, TabPage2, TabPage3, PartLFO, TabPage5, TabPage4, TabPage6, TabPage7})
+        Me.PageTabs = New TabControl With {.Dock = DockStyle.Fill}
+        Me.PageTabs.TabPages.AddRange({General, ControlAssign, TabPage1, TabPage2, TabPage3, PartLFO, TabPage5, TabPage4, TabPage6, TabPage7})
 
         Dim TopPanel As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 30}
         TopPanel.Controls.AddRange({CBPartNo, TBPartName})
-        Me.Controls.Add(Me.SelectedTab)
+        Me.Controls.Add(Me.PageTabs)
         Me.Controls.Add(TopPanel)
         Me.Controls.Add(Me.KeyboardPanel)
         Me.ClientSize = New Size(1200, 800)
@@ -80,7 +80,7 @@ Partial Class Form2
         Return Page
     End Function
 
-    Friend WithEvents SelectedTab As TabControl
+    Friend WithEvents PageTabs As TabControl
     Friend WithEvents General As TabPage
     Friend WithEvents ControlAssign As TabPage
     Friend WithEvents TBPartName As TextBox

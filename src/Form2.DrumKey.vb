@@ -1,7 +1,6 @@
 Partial Public Class Form2
     Inherits System.Windows.Forms.Form
 
-
     ''' <summary>
     ''' Rebuilds every drum key control from the part's dump. Each value is set before its handler
     ''' is attached, so loading a key sends nothing to the instrument.
@@ -23,15 +22,13 @@ Partial Public Class Form2
         DrumKeyEGCanvas.Image = Nothing
         Dim tempDrum() As Byte = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H50, &H0, &H0}
         Dim off As Integer
-        Dim tempString As String
-        Dim k1 As Integer
         If PartNo = -1 OrElse PartType <> "Drum" Then
             Exit Sub
         End If
         ' The high address is &H50 plus the part number. The handlers below send to 80 + PartNo,
         ' which is the same value, so reads and writes use the same block.
-        tempDrum(8) = CByte(&H50 + PartNo)
-        tempDrum(9) = CInt(k - 24)
+        tempDrum(8) = &H50 + PartNo
+        tempDrum(9) = k - 24
         DrumKey = k
         off = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, tempDrum, 11, 0)
         ' From here, off points at the key's first parameter byte. Each offset added below must

@@ -294,16 +294,16 @@ Partial Public Class Form2
         points(0) = New Point(10, 190)
         ' Times are drawn at half scale, so three maximum stages of 127 reach about x = 200 on the
         ' 400-pixel bitmap. The peak at y = 63 lies 127 pixels above the baseline.
-        points(1) = New Point(CInt(10 + AT * GraphRatio), 63)
+        points(1) = New Point(10 + AT * GraphRatio, 63)
         ' The decay 1 level is measured up from the baseline, so a level of 127 matches the attack
         ' peak height.
-        points(2) = New Point(CInt(10 + (AT + D1T) * GraphRatio), 190 - D1L)
+        points(2) = New Point(10 + (AT + D1T) * GraphRatio, 190 - D1L)
         ' A decay 2 time of 127 holds the curve at the decay 1 level. Any other value draws a fall
         ' to zero.
         If D2T = 127 Then
-            points(3) = New Point(CInt(10 + (AT + D1T + D2T) * GraphRatio), 190 - D1L)
+            points(3) = New Point(10 + (AT + D1T + D2T) * GraphRatio, 190 - D1L)
         Else
-            points(3) = New Point(CInt(10 + (AT + D1T + D2T) * GraphRatio), 190)
+            points(3) = New Point(10 + (AT + D1T + D2T) * GraphRatio, 190)
         End If
         g.DrawLines(curvePen, points)
         For i As Integer = 0 To 3

@@ -404,7 +404,6 @@ Partial Public Class Form2
         ' Skipping the 11-byte header makes ofst + n the parameter at address n. For example,
         ' attack time &H14 is at ofst + 20. Keep these offsets in step with the handler addresses.
         ofst += 11
-        'BATCH 49
         Dim ctime, a1time, d1time, d2time, rtime As Integer
         ' Hold time &H18 follows the four times &H14 to &H17 in the block, but it is drawn first.
         ctime = f1.DumpP(PartNo)(ofst + 24)
@@ -480,7 +479,6 @@ Partial Public Class Form2
         Dim ofst As Integer
         ofst = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, SearchCode, 11, 0)
         ofst += 11
-        'BATCH 48
         Dim ctime, a1time, d1time, d2time, rtime As Integer
         ' Addresses &H17 to &H1B are single-byte times. &H1C to &H25 are two-byte levels, so the
         ' levels are read in pairs at offsets 28 to 37.

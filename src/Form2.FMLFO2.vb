@@ -118,7 +118,7 @@ Partial Public Class Form2
     Private Sub LFO2Wave_SelectedIndexchanged(sender As ComboBox, e As EventArgs)
         Dim PutData(2) As Byte
 
-        PutData(0) = CType(sender, ComboBox).SelectedIndex
+        PutData(0) = sender.SelectedIndex
         f1.PutSysParam(&H48, PartNo, 71, PutData, 1)
         f1.PutSysParamMem(PartNo, &H48, PartNo, 71, PutData, 1)
     End Sub
@@ -139,14 +139,14 @@ Partial Public Class Form2
     Private Sub LFO2Phase_SelectedIndexchanged(sender As ComboBox, e As EventArgs)
         Dim PutData(2) As Byte
 
-        PutData(0) = CType(sender, ComboBox).SelectedIndex
+        PutData(0) = sender.SelectedIndex
         f1.PutSysParam(&H48, PartNo, 73, PutData, 1)
         f1.PutSysParamMem(PartNo, &H48, PartNo, 73, PutData, 1)
     End Sub
     Private Sub LFO2KeyOnReset_SelectedIndexchanged(sender As ComboBox, e As EventArgs)
         Dim PutData(2) As Byte
 
-        PutData(0) = CType(sender, ComboBox).SelectedIndex
+        PutData(0) = sender.SelectedIndex
         f1.PutSysParam(&H48, PartNo, 75, PutData, 1)
         f1.PutSysParamMem(PartNo, &H48, PartNo, 75, PutData, 1)
     End Sub

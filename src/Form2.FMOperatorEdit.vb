@@ -1,5 +1,3 @@
-Imports System.Data.Sql
-
 Partial Public Class Form2
     Inherits Form
 #Region "FM"

@@ -186,29 +186,29 @@ Partial Public Class Form2
     Private Sub FMFreqMode_SelectedIndexchanged(sender As ComboBox, e As EventArgs)
         Dim i As Integer = Array.IndexOf(FMFreqMode, sender)
         Dim b(2) As Byte
-        Dim ret As Integer
+        Dim BufAddr As Integer
         b(0) = sender.SelectedIndex
-        ret = f1.PutSysParam(&H49, 16 * i + PartNo, 3, b, 1)
-        ret = f1.PutSysParamMem(PartNo, &H49, 16 * i + PartNo, 3, b, 1)
+        f1.PutSysParam(&H49, 16 * i + PartNo, 3, b, 1)
+        f1.PutSysParamMem(PartNo, &H49, 16 * i + PartNo, 3, b, 1)
         Dim Message(10) As Byte
         Message = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H49, &H0, &H0}
         Message(8) = &H49
         Message(9) = 16 * i + PartNo
-        ret = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, Message, 11, 0)
-        ret = ret + 11
+        BufAddr = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, Message, 11, 0)
+        BufAddr = BufAddr + 11
         ' A knob's range is fixed when it is constructed, so a mode change disposes coarse and
         ' fine and rebuilds them in the same cells. Their values are reread from the local dump,
         ' which keeps the stored coarse and fine bytes across the mode change.
         If FMFreqMode(i).SelectedIndex = 1 Then   'Fixed
             FMCoarse(i).Dispose()
             FMCoarse(i) = New CustomKnob(100, 28, 0, 21, Color.Navy, Color.White, Color.ForestGreen, Nothing, Nothing)
-            FMCoarse(i).Value = f1.DumpP(PartNo)(ret + 4)
+            FMCoarse(i).Value = f1.DumpP(PartNo)(BufAddr + 4)
             FMEditPanel1.Controls.Add(FMCoarse(i), 3, i)
             AddHandler FMCoarse(i).ValueChanged, AddressOf FMCoarse_ValueChanged
 
             FMFine(i).Dispose()
             FMFine(i) = New CustomKnob(100, 28, 0, 127, Color.Navy, Color.White, Color.ForestGreen, Nothing, Nothing)
-            FMFine(i).Value = f1.DumpP(PartNo)(ret + 5)
+            FMFine(i).Value = f1.DumpP(PartNo)(BufAddr + 5)
             FMEditPanel1.Controls.Add(FMFine(i), 4, i)
             AddHandler FMFine(i).ValueChanged, AddressOf FMFine_ValueChanged
             ' Fixed frequency is 0.0067169 * 2^(coarse + fine/128). For example, coarse 10 and
@@ -217,13 +217,13 @@ Partial Public Class Form2
         Else
             FMCoarse(i).Dispose()
             FMCoarse(i) = New CustomKnob(100, 28, 0, 31, Color.Navy, Color.White, Color.ForestGreen, Nothing, Nothing)
-            FMCoarse(i).Value = f1.DumpP(PartNo)(ret + 4)
+            FMCoarse(i).Value = f1.DumpP(PartNo)(BufAddr + 4)
             FMEditPanel1.Controls.Add(FMCoarse(i), 3, i)
             AddHandler FMCoarse(i).ValueChanged, AddressOf FMCoarse_ValueChanged
 
             FMFine(i).Dispose()
             FMFine(i) = New CustomKnob(100, 28, 0, 99, Color.Navy, Color.White, Color.ForestGreen, Nothing, Nothing)
-            FMFine(i).Value = f1.DumpP(PartNo)(ret + 5)
+            FMFine(i).Value = f1.DumpP(PartNo)(BufAddr + 5)
             FMEditPanel1.Controls.Add(FMFine(i), 4, i)
             AddHandler FMFine(i).ValueChanged, AddressOf FMFine_ValueChanged
             ' Ratio is shown as coarse plus fine hundredths, so coarse 2 and fine 50 show "R2.5".
@@ -235,9 +235,7 @@ Partial Public Class Form2
     Private Sub FMCoarse_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim i As Integer = Array.IndexOf(FMCoarse, sender)
         Dim b(2) As Byte
-        ' CType to Byte throws on values above 255, and every knob range on this form tops out at
-        ' 127.
-        b(0) = CType(e.Value, Byte)
+        b(0) = e.Value
         f1.PutSysParam(&H49, 16 * i + PartNo, 4, b, 1)
         f1.PutSysParamMem(PartNo, &H49, 16 * i + PartNo, 4, b, 1)
         ' The frequency label depends on both knobs, so a change to either one recomputes it with
@@ -252,7 +250,7 @@ Partial Public Class Form2
     Private Sub FMFine_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim i As Integer = Array.IndexOf(FMFine, sender)
         Dim b(2) As Byte
-        b(0) = CType(e.Value, Byte)
+        b(0) = e.Value
         f1.PutSysParam(&H49, 16 * i + PartNo, 5, b, 1)
         f1.PutSysParamMem(PartNo, &H49, 16 * i + PartNo, 5, b, 1)
         If FMFreqMode(i).SelectedIndex = 1 Then   'Fixed
@@ -265,7 +263,7 @@ Partial Public Class Form2
     Private Sub FMDetune_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim i As Integer = Array.IndexOf(FMDetune, sender)
         Dim b(2) As Byte
-        b(0) = CType(e.Value, Byte)
+        b(0) = e.Value
         f1.PutSysParam(&H49, 16 * i + PartNo, 6, b, 1)
         f1.PutSysParamMem(PartNo, &H49, 16 * i + PartNo, 6, b, 1)
     End Sub
@@ -273,7 +271,7 @@ Partial Public Class Form2
     Private Sub FMPKFSens_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim i As Integer = Array.IndexOf(FMPKFSens, sender)
         Dim b(2) As Byte
-        b(0) = CType(e.Value, Byte)
+        b(0) = e.Value
         f1.PutSysParam(&H49, 16 * i + PartNo, 7, b, 1)
         f1.PutSysParamMem(PartNo, &H49, 16 * i + PartNo, 7, b, 1)
     End Sub
@@ -282,7 +280,7 @@ Partial Public Class Form2
     Private Sub FMOpLevel_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim i As Integer = Array.IndexOf(FMOpLevel, sender)
         Dim b(2) As Byte
-        b(0) = CType(e.Value, Byte)
+        b(0) = e.Value
         f1.PutSysParam(&H49, 16 * i + PartNo, 26, b, 1)
         f1.PutSysParamMem(PartNo, &H49, 16 * i + PartNo, 26, b, 1)
     End Sub
@@ -298,7 +296,7 @@ Partial Public Class Form2
     Private Sub FMSkirt_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim i As Integer = Array.IndexOf(FMSkirt, sender)
         Dim b(2) As Byte
-        b(0) = CType(e.Value, Byte)
+        b(0) = e.Value
         f1.PutSysParam(&H49, 16 * i + PartNo, &HA, b, 1)
         f1.PutSysParamMem(PartNo, &H49, 16 * i + PartNo, &HA, b, 1)
     End Sub
@@ -306,7 +304,7 @@ Partial Public Class Form2
     Private Sub FMOscResonance_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim i As Integer = Array.IndexOf(FMOscResonance, sender)
         Dim b(2) As Byte
-        b(0) = CType(e.Value, Byte)
+        b(0) = e.Value
         f1.PutSysParam(&H49, 16 * i + PartNo, &HB, b, 1)
         f1.PutSysParamMem(PartNo, &H49, 16 * i + PartNo, &HB, b, 1)
     End Sub
@@ -322,18 +320,16 @@ Partial Public Class Form2
     Private Sub FMPVSens_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim i As Integer = Array.IndexOf(FMPVSens, sender)
         Dim b(2) As Byte
-        b(0) = CType(e.Value, Byte)
+        b(0) = e.Value
         f1.PutSysParam(&H49, 16 * i + PartNo, 8, b, 1)
         f1.PutSysParamMem(PartNo, &H49, 16 * i + PartNo, 8, b, 1)
     End Sub
 
     Private Sub DispFMEdit()
         Dim i As Integer
-        Dim Message(10) As Byte
         FMEditPanel4.Controls.ClearAndDispose()
         FMEditPanel3.Controls.ClearAndDispose()
         FMEditPanel5.Controls.ClearAndDispose()
-        Message = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H48, &H0, &H0}
         If PartNo <> -1 AndAlso PartType = "FM" Then
             For i = 0 To 3
                 FMEGSelect(i) = New RadioButton()

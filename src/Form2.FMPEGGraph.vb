@@ -85,5 +85,4 @@ Partial Public Class Form2
 
     End Sub
 
-
 End Class

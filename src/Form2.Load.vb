@@ -66,25 +66,25 @@ Partial Public Class Form2
         InitArpeggio = False
         ' If the last tab was a type-specific edit tab, open the edit tab for this part's type
         ' instead. Indexes 6, 7 and 8 must stay the AWMEdit, DrumEdit and FMEdit pages.
-        Select Case SelectedTab.TabPages(f1.lastTab).Text
+        Select Case PageTabs.TabPages(f1.lastTab).Text
             Case "AWMEdit", "DrumEdit", "FMEdit"
                 Select Case PartType
                     Case "AWM"
-                        SelectedTab.SelectedIndex = 6
+                        PageTabs.SelectedIndex = 6
                     Case "Drum"
-                        SelectedTab.SelectedIndex = 7
+                        PageTabs.SelectedIndex = 7
                     Case "FM"
-                        SelectedTab.SelectedIndex = 8
+                        PageTabs.SelectedIndex = 8
                     Case Else
-                        SelectedTab.SelectedIndex = f1.lastTab
+                        PageTabs.SelectedIndex = f1.lastTab
                 End Select
             Case Else
-                SelectedTab.SelectedIndex = f1.lastTab
+                PageTabs.SelectedIndex = f1.lastTab
         End Select
         ' The handlers are attached only after the first selection, so setting up the controls
         ' does not fire them. The first page is filled by the explicit call below.
         AddHandler CBPartNo.SelectedIndexChanged, AddressOf CBPartNo_SelectedIndexChanged
-        AddHandler SelectedTab.SelectedIndexChanged, AddressOf SelectedTab_SelectedIndexChanged
+        AddHandler PageTabs.SelectedIndexChanged, AddressOf PageTabs_SelectedIndexChanged
 
         kbd = New Keyboard
         KeyboardPanel.Width = 800
@@ -103,7 +103,7 @@ Partial Public Class Form2
 
         ' The tab is captured before the part changes, so the same page can be chosen again for
         ' the new part.
-        lastTab = SelectedTab.SelectedIndex
+        lastTab = PageTabs.SelectedIndex
         ' Item "0" becomes -1, which is Common.
         n = Integer.Parse(CStr(sender.SelectedItem)) - 1
         PartNo = n
@@ -140,20 +140,20 @@ Partial Public Class Form2
         InitAWMEdit = False
         InitFMEdit = False
         InitArpeggio = False
-        Select Case SelectedTab.TabPages(lastTab).Text
+        Select Case PageTabs.TabPages(lastTab).Text
             Case "AWMEdit", "DrumEdit", "FMEdit"
                 Select Case PartType
                     Case "AWM"
-                        SelectedTab.SelectedIndex = 6
+                        PageTabs.SelectedIndex = 6
                     Case "Drum"
-                        SelectedTab.SelectedIndex = 7
+                        PageTabs.SelectedIndex = 7
                     Case "FM"
-                        SelectedTab.SelectedIndex = 8
+                        PageTabs.SelectedIndex = 8
                     Case Else
-                        SelectedTab.SelectedIndex = lastTab
+                        PageTabs.SelectedIndex = lastTab
                 End Select
             Case Else
-                SelectedTab.SelectedIndex = lastTab
+                PageTabs.SelectedIndex = lastTab
         End Select
         ' Choosing the same index does not raise SelectedIndexChanged, so the page is filled here
         ' explicitly.
@@ -219,13 +219,13 @@ Partial Public Class Form2
         Me.ActiveControl = Nothing
     End Sub
 
-    Private Sub SelectedTab_SelectedIndexChanged(sender As TabControl, e As EventArgs)
+    Private Sub PageTabs_SelectedIndexChanged(sender As TabControl, e As EventArgs)
         DispSelectedPage()
     End Sub
 
     Private Sub DispSelectedPage()
         ' The tab is saved so the next window opens on the same page.
-        f1.lastTab = SelectedTab.SelectedIndex
+        f1.lastTab = PageTabs.SelectedIndex
         ' The key lit for the drum part before is turned off, so at most one key stays lit.
         kbd.OffDisp(lastDrumKey)
         If PartType = "Drum" Then
@@ -233,7 +233,7 @@ Partial Public Class Form2
             lastDrumKey = 38
             kbd.OnDisp(lastDrumKey)
         End If
-        Select Case SelectedTab.TabPages(SelectedTab.SelectedIndex).Text
+        Select Case PageTabs.TabPages(PageTabs.SelectedIndex).Text
             Case "General"
                 If InitGeneral = False Then
                     DispGeneral()

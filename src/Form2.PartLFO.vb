@@ -31,7 +31,7 @@ Partial Public Class Form2
         idx(8) = &H31
         ' Block &H31 / &H40+PartNo is the same address the handlers below write to, so what is
         ' read here and what is written back stay on one block. For example, PartNo 2 gives &H42.
-        idx(9) = CByte(&H40 + PartNo)
+        idx(9) = &H40 + PartNo
 
         c = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, idx, 11, 0)
         ' The search result is moved past the 11 header bytes, so c points at the first parameter
@@ -156,7 +156,7 @@ Partial Public Class Form2
         ctlDest.SelectedIndex = iDest
         ctlDest.DropDownStyle = ComboBoxStyle.DropDownList
         Me.PartLFOPanel4.Controls.Add(ctlDest, 0, 0)
-        AddHandler ctlDest.SelectedIndexChanged, AddressOf LFODist1_SelectedIndexChanged
+        AddHandler ctlDest.SelectedIndexChanged, AddressOf LFODest1_SelectedIndexChanged
 
         Dim ctlDest2 As New ComboBox()
         ctlDest2.Width = 260
@@ -185,7 +185,7 @@ Partial Public Class Form2
         ctlDest2.SelectedIndex = iDest2
         ctlDest2.DropDownStyle = ComboBoxStyle.DropDownList
         Me.PartLFOPanel4.Controls.Add(ctlDest2, 0, 1)
-        AddHandler ctlDest2.SelectedIndexChanged, AddressOf LFODist2_SelectedIndexChanged
+        AddHandler ctlDest2.SelectedIndexChanged, AddressOf LFODest2_SelectedIndexChanged
 
         Dim ctlDest3 As New ComboBox()
         ctlDest3.Width = 260
@@ -213,7 +213,7 @@ Partial Public Class Form2
         ctlDest3.SelectedIndex = iDest3
         ctlDest3.DropDownStyle = ComboBoxStyle.DropDownList
         Me.PartLFOPanel4.Controls.Add(ctlDest3, 0, 2)
-        AddHandler ctlDest3.SelectedIndexChanged, AddressOf LFODist3_SelectedIndexChanged
+        AddHandler ctlDest3.SelectedIndexChanged, AddressOf LFODest3_SelectedIndexChanged
 
         Dim p11a As New CustomKnob(100, 28, &H0, &H7F, Color.Navy, Color.White, Color.ForestGreen, Nothing, Nothing)
         p11a.Value = f1.DumpP(PartNo)(c + &HC)
@@ -240,7 +240,7 @@ Partial Public Class Form2
                 idx(8) = &H42
                 ' The element number goes in the high nibble and the part in the low nibble. For
                 ' example, element 2 of part 3 gives &H23.
-                idx(9) = CByte(&H10 * ii + PartNo)
+                idx(9) = &H10 * ii + PartNo
 
                 c = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, idx, 11, 0)
                 c = c + 11
@@ -366,7 +366,7 @@ Partial Public Class Form2
         f1.PutSysParamMem(PartNo, &H31, &H40 + PartNo, 0, PutData, 1)
     End Sub
 
-    Private Sub LFODist1_SelectedIndexChanged(sender As ComboBox, e As EventArgs)
+    Private Sub LFODest1_SelectedIndexChanged(sender As ComboBox, e As EventArgs)
         Dim PutData(2) As Byte
         Dim val As Integer
         val = sender.SelectedIndex
@@ -383,7 +383,7 @@ Partial Public Class Form2
         f1.PutSysParamMem(PartNo, &H31, &H40 + PartNo, 11, PutData, 1)
     End Sub
 
-    Private Sub LFODist2_SelectedIndexChanged(sender As ComboBox, e As EventArgs)
+    Private Sub LFODest2_SelectedIndexChanged(sender As ComboBox, e As EventArgs)
         Dim PutData(2) As Byte
         Dim val As Integer
         val = sender.SelectedIndex
@@ -400,7 +400,7 @@ Partial Public Class Form2
         f1.PutSysParamMem(PartNo, &H31, &H40 + PartNo, 14, PutData, 1)
     End Sub
 
-    Private Sub LFODist3_SelectedIndexChanged(sender As ComboBox, e As EventArgs)
+    Private Sub LFODest3_SelectedIndexChanged(sender As ComboBox, e As EventArgs)
         Dim PutData(2) As Byte
         Dim val As Integer
         val = sender.SelectedIndex

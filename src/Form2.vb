@@ -76,7 +76,6 @@ Partial Public Class Form2
     Private FMCoarse(7) As CustomKnob
     Private FMFine(7) As CustomKnob
     Private FMFreq(7) As Label
-    Private FMFreqency(7) As Label
     Private FMDetune(7) As CustomKnob
     Private FMPKFSens(7) As CustomKnob
     Private FMOpLevel(7) As CustomKnob

@@ -32,7 +32,7 @@ Public Class BuildTests
         Dim changed As Boolean
         ClearLog()
         OnDialog(Of Form2)(Sub(f2)
-                               f2.SelectedTab.SelectedIndex = 8
+                               f2.PageTabs.SelectedIndex = 8
                                OnDialog(Of AlgorithmSelect)(Sub(a)
                                                                 Dim pict = CType(a.Controls(0), FlowLayoutPanel).Controls.Cast(Of Control).First(Function(c) CInt(c.Tag) = 10)
                                                                 Invoke(pict, "OnClick", EventArgs.Empty)

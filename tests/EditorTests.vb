@@ -29,7 +29,7 @@ Public Class EditorTests
     ''' <summary>Opens the editor on a part (-1: Common) at a page and runs the action in it.</summary>
     Public Shared Sub Edit(f1 As Form1, part As Integer, page As Integer, act As Action(Of Form2))
         OnDialog(Of Form2)(Sub(f2)
-                               f2.SelectedTab.SelectedIndex = page
+                               f2.PageTabs.SelectedIndex = page
                                act(f2)
                            End Sub)
         If part < 0 Then
@@ -74,7 +74,7 @@ Public Class EditorTests
         For Each part In {-1, 0, 1, 2}
             Edit(f1, part, 0, Sub(f2)
                                   For page = 1 To 9
-                                      f2.SelectedTab.SelectedIndex = page
+                                      f2.PageTabs.SelectedIndex = page
                                   Next
                                   opened.Add(f2.PartType & " " & f2.TBPartName.Text.Trim())
                               End Sub)

@@ -13,7 +13,7 @@ Public Class SubDialogTests
 
     ''' <summary>Clicks the element's name button on AWMEdit and chooses the waveform in WaveSearch.</summary>
     Private Shared Sub ChooseWaveform(f2 As Form2, element As Integer, name As String)
-        f2.SelectedTab.SelectedIndex = 6
+        f2.PageTabs.SelectedIndex = 6
         OnDialog(Of WaveSearch)(Sub(w) Choose(w, w.WaveformList, name))
         CType(Item(Of Control)(f2, "ElName", element), Button).PerformClick()
     End Sub
@@ -117,7 +117,7 @@ Public Class SubDialogTests
                                         f2.CBPartNo.SelectedItem = "1"
                                         ChooseWaveform(f2, 0, "Sample Pad 1")
                                         f2.CBPartNo.SelectedItem = "2"
-                                        f2.SelectedTab.SelectedIndex = 9
+                                        f2.PageTabs.SelectedIndex = 9
                                         OnDialog(Of ArpSearch)(Sub(a) Choose(a, a.ArpList, "Sample Arp 2"))
                                         CType(Item(Of Control)(f2, "ArpName", 0), Button).PerformClick()
                                     End Sub)

@@ -46,7 +46,7 @@ Public Class SuperKnobMotionSeqTests
             For Each index In {0, 2}
                 Dim i = index
                 Dim openEditor As Action(Of Form) = Sub(d)
-                                                        OnDialog(Of Form2)(Sub(f2) opened.Add(f2.PartNo & " " & f2.SelectedTab.SelectedTab.Text))
+                                                        OnDialog(Of Form2)(Sub(f2) opened.Add(f2.PartNo & " " & f2.PageTabs.SelectedTab.Text))
                                                         Item(Of Button)(d, "CaBtn", i).PerformClick()
                                                     End Sub
                 If dialogButton Is f1.SuperKnobEdit Then OnDialog(Of SuperKnob)(openEditor) Else OnDialog(Of MotionSeq)(openEditor)
