@@ -51,7 +51,7 @@ Partial Public Class Form2
             End If
         Else
             SearchP(8) = &H38
-            SearchP(9) = CByte(PartNo)
+            SearchP(9) = PartNo
             top1 = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, SearchP, 11, 0)
             If top1 < 0 Then
                 Me.CTable.ResumeLayout()
@@ -308,7 +308,7 @@ Partial Public Class Form2
             End If
         Else
             SearchEG(8) = &H38
-            SearchEG(9) = CByte(16 + PartNo)
+            SearchEG(9) = 16 + PartNo
             top2 = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, SearchEG, 11, 0)
             If top2 < 0 Then
                 Me.CTable.ResumeLayout()
@@ -680,7 +680,7 @@ Partial Public Class Form2
                 SearchP(8) = &H41
                 ' Element j of part PartNo is addressed as &H10 * j + PartNo, so part 2, element 3
                 ' gives &H32. Byte 10 is reset to 0 for every element search.
-                SearchP(9) = CByte(&H10 * j + PartNo)
+                SearchP(9) = &H10 * j + PartNo
                 SearchP(10) = &H0
                 topEl = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, SearchP, 11, 0)
                 If topEl < 0 Then
@@ -713,7 +713,7 @@ Partial Public Class Form2
         If PartType = "FM" Then
             For j = 0 To 7 'EL. No.
                 SearchP(8) = &H49
-                SearchP(9) = CByte(&H10 * j + PartNo)
+                SearchP(9) = &H10 * j + PartNo
                 SearchP(10) = &H0
                 topEl = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, SearchP, 11, 0)
                 If topEl < 0 Then
@@ -741,7 +741,7 @@ Partial Public Class Form2
         If PartType = "FM" Then
             For j = 0 To 7 'EL. No.
                 SearchP(8) = &H49
-                SearchP(9) = CByte(&H10 * j + PartNo)
+                SearchP(9) = &H10 * j + PartNo
                 SearchP(10) = &H0
                 topEl = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, SearchP, 11, 0)
                 If topEl < 0 Then
@@ -762,7 +762,7 @@ Partial Public Class Form2
                 ' One value per element, element j in column j; row 0 holds this value and row 1
                 ' the one below.
                 Me.CSTable.Controls.Add(LoopCS, j, 0)
-                AddHandler LoopCS.ValueChanged, AddressOf Me.PCS_ValueChanged
+                AddHandler LoopCS.ValueChanged, AddressOf Me.LoopCS_ValueChanged
             Next j 'EL. No.
         End If
 
@@ -770,7 +770,7 @@ Partial Public Class Form2
         If PartType = "FM" Then
             For j = 0 To 7 'EL. No.
                 SearchP(8) = &H49
-                SearchP(9) = CByte(&H10 * j + PartNo)
+                SearchP(9) = &H10 * j + PartNo
                 SearchP(10) = &H0
                 topEl = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, SearchP, 11, 0)
                 If topEl < 0 Then
@@ -787,7 +787,7 @@ Partial Public Class Form2
                 PhCS.Maximum = 7
                 PhCS.Value = k
                 Me.CSTable.Controls.Add(PhCS, j, 1)
-                AddHandler PhCS.ValueChanged, AddressOf Me.LCS_ValueChanged
+                AddHandler PhCS.ValueChanged, AddressOf Me.PhaseCS_ValueChanged
             Next j 'EL. No.
         End If
 

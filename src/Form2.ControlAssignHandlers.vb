@@ -308,11 +308,10 @@ Partial Public Class Form2
     ''' whose first two bytes are zero.
     ''' </summary>
     Private Sub ElSw_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim i, element, valSW1, valSW2, valSW3, iBt, pos As Integer
+        Dim element, valSW1, valSW2, valSW3, iBt, pos As Integer
         Dim rq1(14), receive(10) As Byte
         Dim j As ECheckBox
 
-        i = sender.index
         element = sender.element
         ' The address is set per part type below: AWM uses 41 / (10 * element + part) / 19, and FM
         ' uses 49 / (10 * element + part) / 25.
@@ -385,15 +384,14 @@ Partial Public Class Form2
         Return Nothing
     End Function
 
-    Private Sub PCS_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim i, RecvLenCheck As Integer
+    Private Sub LoopCS_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim RecvLenCheck As Integer
         Dim b1(10), rq1(10) As Byte
 
         b1(0) = &HF0 : b1(1) = &H43 : b1(2) = &H10 : b1(3) = &H7F : b1(4) = &H1C : b1(5) = ProductID : b1(6) = &H38 : b1(7) = &H0 : b1(8) = &H0 : b1(9) = &H0 : b1(10) = &HF7
         rq1(0) = &HF0 : rq1(1) = &H43 : rq1(2) = &H0 : rq1(3) = &H7F : rq1(4) = &H1C : rq1(5) = &HFF : rq1(6) = &HFF : rq1(7) = ProductID
         rq1(8) = &H38 : rq1(9) = &H0 : rq1(10) = &H0
 
-        i = sender.index
         b1(6) = sender.Ah
         b1(7) = sender.Am
         b1(8) = sender.Al
@@ -413,23 +411,20 @@ Partial Public Class Form2
 
     End Sub
 
-    Private Sub LCS_ValueChanged(sender As Object, e As EventArgs)
+    Private Sub PhaseCS_ValueChanged(sender As Object, e As EventArgs)
 
         ' The message is 11 bytes. Bytes 6 to 8 carry the parameter address from the knob and byte
         ' 9 the value, so the length passed to the send must stay 11.
         Dim LCSA() As Byte = {&HF0, &H43, &H10, &H7F, &H1C, ProductId, &H38, &H0, &H0, &H0, &HF7} 'LCS_1 Temp Edit buffer
         Dim LCSA2() As Byte = {&HF0, &H43, &H0, &H7F, &H1C, &HFF, &HFF, ProductId, &H38, &H0, &H0}
-        Dim RecvP, off, max As Integer
-        Dim i As Integer
-        ' The read of i is never used below. Address and value come from the sender's late-bound
-        ' members.
-        i = CInt(sender.index)
-        LCSA(6) = CByte(sender.Ah)
-        LCSA(7) = CByte(sender.Am)
-        LCSA(8) = CByte(sender.Al)
+        Dim off As Integer
+        ' Address and value come from the sender's late-bound members.
+        LCSA(6) = sender.Ah
+        LCSA(7) = sender.Am
+        LCSA(8) = sender.Al
         ' The same value plus 7 is sent and stored, so the instrument and the dump always agree. A
         ' knob value of 0 becomes byte 7, and 120 becomes 127.
-        LCSA(9) = CByte(sender.value + 7)
+        LCSA(9) = sender.value + 7
         LCSA(10) = &HF7
         ' Only the send depends on Online. The dump below is updated either way, so offline edits
         ' are kept.
@@ -438,12 +433,12 @@ Partial Public Class Form2
         End If
         ' The search pattern ends in low address 0, so it finds the start of the block that holds
         ' this parameter, not the parameter itself.
-        LCSA2(8) = CByte(sender.Ah)
-        LCSA2(9) = CByte(sender.am)
+        LCSA2(8) = sender.Ah
+        LCSA2(9) = sender.am
         LCSA2(10) = 0
         ' The 11 bytes of the block header are skipped before the low address is added. For Al = 5
         ' the byte at off + 16 is written.
         off = f1.ByteSearch(f1.DumpP(PartNo), RecvLenP, LCSA2, 11, 0)
-        f1.DumpP(PartNo)(CInt(off + 11 + sender.al)) = CByte(sender.value + 7)
+        f1.DumpP(PartNo)(off + 11 + sender.al) = sender.value + 7
     End Sub
 End Class

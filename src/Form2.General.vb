@@ -403,7 +403,7 @@ Partial Public Class Form2
                 MultiMode.SelectedIndex = f1.DumpP(PartNo)(i + 53)
                 MultiMode.DropDownStyle = ComboBoxStyle.DropDownList
                 PBPanel.Controls.Add(MultiMode, 3, 0)
-                AddHandler MultiMode.SelectedIndexChanged, AddressOf KeyAssignMode_SelectedIndexChangedChanged
+                AddHandler MultiMode.SelectedIndexChanged, AddressOf KeyAssignMode_SelectedIndexChanged
                 '*************
                 'Portamento Page
                 '*************
@@ -485,7 +485,7 @@ Partial Public Class Form2
                 P_G_Resonance.Value = f1.DumpP(PartNo)(i + 81)
                 G_FEGPanel.Controls.Add(P_G_Resonance, 5, 0)
                 AddHandler P_G_Resonance.ValueChanged, AddressOf G_Resonance_ValueChanged
-                'GO1 AEG
+                'G01 AEG
                 'Attack(15)
                 Dim P_AEGAttack As New CustomKnob(100, 28, 0, 127, Color.Navy, Color.White, Color.ForestGreen, New CustomKnob.v2tDelegate(AddressOf EGOffset), Nothing)
                 P_AEGAttack.Visible = True

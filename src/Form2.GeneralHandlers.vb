@@ -335,7 +335,7 @@ Partial Public Class Form2
     ''' Key assign mode uses offset 53, next to polyphony at 54. Both send the selected index
     ''' unchanged.
     ''' </summary>
-    Private Sub KeyAssignMode_SelectedIndexChangedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub KeyAssignMode_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim g(2) As Byte
 
         g(0) = sender.SelectedIndex

@@ -121,20 +121,20 @@ Partial Public Class Form2
                                 Case Else
                                     v2t = Nothing
                             End Select
-                            ANumUpDown(i) = New CustomKnob(150, 28, Integer.Parse(row(11)), Integer.Parse(row(12)), Color.Maroon, Color.White, Color.Pink, v2t, row)
+                            InsAParamKnob(i) = New CustomKnob(150, 28, Integer.Parse(row(11)), Integer.Parse(row(12)), Color.Maroon, Color.White, Color.Pink, v2t, row)
                         Else
                             v2t = Nothing
-                            ANumUpDown(i) = New CustomKnob(150, 28, Integer.Parse(row(11)), Integer.Parse(row(12)), Color.Navy, Color.White, Color.ForestGreen, v2t, row)
+                            InsAParamKnob(i) = New CustomKnob(150, 28, Integer.Parse(row(11)), Integer.Parse(row(12)), Color.Navy, Color.White, Color.ForestGreen, v2t, row)
                         End If
                         ' Each parameter takes two bytes, high then low, with the high byte
                         ' weighted by &H80 (128). Bytes 1 and 5 give 1*128+5 = 133. Parameter i
                         ' starts at pos+3+2*i, so slot 23 reads pos+49 and pos+50.
-                        ANumUpDown(i).Value = f1.DumpC(pos + 3 + (i * 2)) * &H80 + f1.DumpC(pos + 3 + (i * 2) + 1)
-                        InsAPanel.Controls.Add(ANumUpDown(i), 2, i + 1)
+                        InsAParamKnob(i).Value = f1.DumpC(pos + 3 + (i * 2)) * &H80 + f1.DumpC(pos + 3 + (i * 2) + 1)
+                        InsAPanel.Controls.Add(InsAParamKnob(i), 2, i + 1)
 
                         ' Attached only after Value is loaded from the dump, so the initial load
                         ' does not run the change handler.
-                        AddHandler ANumUpDown(i).ValueChanged, AddressOf ANumUpDown_ValueChanged
+                        AddHandler InsAParamKnob(i).ValueChanged, AddressOf InsAParamKnob_ValueChanged
 
                     End If
                 Next 'row
@@ -235,16 +235,16 @@ Partial Public Class Form2
                                 Case Else
                                     v2t = Nothing
                             End Select
-                            ANumUpDown(i) = New CustomKnob(150, 28, Integer.Parse(row(11)), Integer.Parse(row(12)), Color.Maroon, Color.White, Color.Pink, v2t, row)
+                            InsAParamKnob(i) = New CustomKnob(150, 28, Integer.Parse(row(11)), Integer.Parse(row(12)), Color.Maroon, Color.White, Color.Pink, v2t, row)
                         Else
                             v2t = Nothing
-                            ANumUpDown(i) = New CustomKnob(150, 28, Integer.Parse(row(11)), Integer.Parse(row(12)), Color.Navy, Color.White, Color.ForestGreen, v2t, row)
+                            InsAParamKnob(i) = New CustomKnob(150, 28, Integer.Parse(row(11)), Integer.Parse(row(12)), Color.Navy, Color.White, Color.ForestGreen, v2t, row)
                         End If
                         ' Same two-byte, 128-weighted decoding as the common block.
-                        ANumUpDown(i).Value = f1.DumpP(PartNo)(pos + 3 + (i * 2)) * &H80 + f1.DumpP(PartNo)(pos + 3 + (i * 2) + 1)
-                        InsAPanel.Controls.Add(ANumUpDown(i), 2, i + 1)
+                        InsAParamKnob(i).Value = f1.DumpP(PartNo)(pos + 3 + (i * 2)) * &H80 + f1.DumpP(PartNo)(pos + 3 + (i * 2) + 1)
+                        InsAPanel.Controls.Add(InsAParamKnob(i), 2, i + 1)
 
-                        AddHandler ANumUpDown(i).ValueChanged, AddressOf ANumUpDown_ValueChanged
+                        AddHandler InsAParamKnob(i).ValueChanged, AddressOf InsAParamKnob_ValueChanged
                     End If
                 Next 'row
             Next 'i

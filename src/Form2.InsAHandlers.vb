@@ -91,11 +91,11 @@ Partial Public Class Form2
 
         DispInsA()
     End Sub
-    Private Sub ANumUpDown_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
+    Private Sub InsAParamKnob_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim val As Integer
         val = e.Value
         Dim Index As Integer
-        Index = Array.IndexOf(ANumUpDown, sender)
+        Index = Array.IndexOf(InsAParamKnob, sender)
         Dim dat(2) As Byte
         ' The value is split into two 7-bit bytes, high then low, e.g. 300 gives 2 and 44.
         dat(0) = Int(val / 128)

@@ -79,7 +79,7 @@ Partial Public Class Form2
             InsBPanel.Controls.Add(ComboBox2, 2, 0)
             AddHandler ComboBox2.SelectedIndexChanged, AddressOf InsBPreset_SelectedIndexChanged
 
-            ' Up to 24 parameter slots, 0 to 23; BNumUpDown must have at least 24 entries.
+            ' Up to 24 parameter slots, 0 to 23; InsBParamKnob must have at least 24 entries.
             For i As Integer = 0 To 23
                 Dim Label As Label
 
@@ -144,21 +144,21 @@ Partial Public Class Form2
                             End Select
                             ' Columns 11 and 12 must parse as integers. They are the same pair
                             ' shown in the label as "min-max".
-                            BNumUpDown(i) = New CustomKnob(150, 28, Integer.Parse(COL(11)), Integer.Parse(COL(12)), Color.Maroon, Color.White, Color.Pink, V2TDelegate, COL)
+                            InsBParamKnob(i) = New CustomKnob(150, 28, Integer.Parse(COL(11)), Integer.Parse(COL(12)), Color.Maroon, Color.White, Color.Pink, V2TDelegate, COL)
                         Else
                             V2TDelegate = Nothing
-                            BNumUpDown(i) = New CustomKnob(150, 28, Integer.Parse(COL(11)), Integer.Parse(COL(12)), Color.Navy, Color.White, Color.ForestGreen, V2TDelegate, COL)
+                            InsBParamKnob(i) = New CustomKnob(150, 28, Integer.Parse(COL(11)), Integer.Parse(COL(12)), Color.Navy, Color.White, Color.ForestGreen, V2TDelegate, COL)
                         End If
 
                         ' Each value is two 7-bit bytes, high byte first. For example, 1 and 5
                         ' give 1*128+5 = 133. Slot 23 reads o+49 and o+50.
-                        BNumUpDown(i).Value = f1.DumpC(o + 3 + i * 2) * 128 + f1.DumpC(o + 4 + i * 2)
+                        InsBParamKnob(i).Value = f1.DumpC(o + 3 + i * 2) * 128 + f1.DumpC(o + 4 + i * 2)
 
-                        InsBPanel.Controls.Add(BNumUpDown(i), 2, i + 1)
+                        InsBPanel.Controls.Add(InsBParamKnob(i), 2, i + 1)
 
                         ' Attached after the value is set, so the initial value does not fire a
                         ' change.
-                        AddHandler BNumUpDown(i).ValueChanged, AddressOf BNumUpDown_ValueChanged
+                        AddHandler InsBParamKnob(i).ValueChanged, AddressOf InsBParamKnob_ValueChanged
 
                     End If
                 Next
@@ -279,17 +279,17 @@ Partial Public Class Form2
                                 Case Else
                                     V2TDelegate = Nothing
                             End Select
-                            BNumUpDown(i) = New CustomKnob(150, 28, Integer.Parse(COL(11)), Integer.Parse(COL(12)), Color.Maroon, Color.White, Color.Pink, V2TDelegate, COL)
+                            InsBParamKnob(i) = New CustomKnob(150, 28, Integer.Parse(COL(11)), Integer.Parse(COL(12)), Color.Maroon, Color.White, Color.Pink, V2TDelegate, COL)
                         Else
                             V2TDelegate = Nothing
-                            BNumUpDown(i) = New CustomKnob(150, 28, Integer.Parse(COL(11)), Integer.Parse(COL(12)), Color.Navy, Color.White, Color.ForestGreen, V2TDelegate, COL)
+                            InsBParamKnob(i) = New CustomKnob(150, 28, Integer.Parse(COL(11)), Integer.Parse(COL(12)), Color.Navy, Color.White, Color.ForestGreen, V2TDelegate, COL)
                         End If
 
-                        BNumUpDown(i).Value = f1.DumpP(PartNo)(o + 3 + i * 2) * 128 + f1.DumpP(PartNo)(o + 4 + i * 2)
+                        InsBParamKnob(i).Value = f1.DumpP(PartNo)(o + 3 + i * 2) * 128 + f1.DumpP(PartNo)(o + 4 + i * 2)
 
-                        InsBPanel.Controls.Add(BNumUpDown(i), 2, i + 1)
+                        InsBPanel.Controls.Add(InsBParamKnob(i), 2, i + 1)
 
-                        AddHandler BNumUpDown(i).ValueChanged, AddressOf BNumUpDown_ValueChanged
+                        AddHandler InsBParamKnob(i).ValueChanged, AddressOf InsBParamKnob_ValueChanged
 
                     End If
                 Next

@@ -93,13 +93,13 @@ Partial Public Class Form2
         DispInsB()
     End Sub
 
-    Private Sub BNumUpDown_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
+    Private Sub InsBParamKnob_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
 
         Dim index As Integer
         Dim tvalue As Integer = e.Value
         ' The knob's position in the array is its parameter number. For example, index 5 writes
         ' address 13.
-        index = Array.IndexOf(BNumUpDown, sender)
+        index = Array.IndexOf(InsBParamKnob, sender)
         Dim sdata(2) As Byte
         ' Each value is split into two 7-bit bytes, high part first. For example, 300 becomes 2
         ' and 44. Values stay below 16384.

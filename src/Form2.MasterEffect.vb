@@ -110,16 +110,16 @@ Partial Public Class Form2
                             Case Else
                                 ctrv = Nothing
                         End Select
-                        MfxNumUpDown(k) = New CustomKnob(150, 28, Integer.Parse(row(11)), Integer.Parse(row(12)), Color.Maroon, Color.White, Color.Pink, ctrv, row)
+                        MfxParamKnob(k) = New CustomKnob(150, 28, Integer.Parse(row(11)), Integer.Parse(row(12)), Color.Maroon, Color.White, Color.Pink, ctrv, row)
                     Else
                         ctrv = Nothing
-                        MfxNumUpDown(k) = New CustomKnob(150, 28, Integer.Parse(row(11)), Integer.Parse(row(12)), Color.Navy, Color.White, Color.ForestGreen, ctrv, row)
+                        MfxParamKnob(k) = New CustomKnob(150, 28, Integer.Parse(row(11)), Integer.Parse(row(12)), Color.Navy, Color.White, Color.ForestGreen, ctrv, row)
                     End If
                     ' Each parameter is two 7-bit bytes, high first, at 3 + k*2 past the header;
                     ' bytes 1 and 10 give 1*128 + 10 = 138.
-                    MfxNumUpDown(k).Value = f1.DumpC(offset + 3 + k * 2) * 128 + f1.DumpC(offset + 4 + k * 2)
-                    MfxPanel.Controls.Add(MfxNumUpDown(k), 2, k + 1)
-                    AddHandler MfxNumUpDown(k).ValueChanged, AddressOf MfxNumUpDown_ValueChanged
+                    MfxParamKnob(k).Value = f1.DumpC(offset + 3 + k * 2) * 128 + f1.DumpC(offset + 4 + k * 2)
+                    MfxPanel.Controls.Add(MfxParamKnob(k), 2, k + 1)
+                    AddHandler MfxParamKnob(k).ValueChanged, AddressOf MfxParamKnob_ValueChanged
                 End If
             Next
         Next
@@ -187,10 +187,10 @@ Partial Public Class Form2
         ' handlers.
         DispMfx()
     End Sub
-    Private Sub MfxNumUpDown_ValueChanged(ByVal sender As CustomKnob, ByVal e As CustomKnobEventArgs)
+    Private Sub MfxParamKnob_ValueChanged(ByVal sender As CustomKnob, ByVal e As CustomKnobEventArgs)
         Dim ctr As Integer = e.Value
         ' The knob's array position is its parameter slot k.
-        Dim Ind As Integer = Array.IndexOf(MfxNumUpDown, sender)
+        Dim Ind As Integer = Array.IndexOf(MfxParamKnob, sender)
         Dim cntrec(2) As Byte
         ' This split must mirror the read in DispMfx: 138 becomes 1 and 10. Values must stay
         ' within 0 to 16383 to fit two 7-bit bytes.

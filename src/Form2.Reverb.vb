@@ -89,7 +89,7 @@ Partial Public Class Form2
                     End If
                     RevPanel.Controls.Add(revType, 1, idx2 + 1)
                     f1.RevParamName(idx2) = arr(10)
-                    ' Dry/Wet parameters get a label instead of a knob. Their RevNumUpDown slot is
+                    ' Dry/Wet parameters get a label instead of a knob. Their RevParamKnob slot is
                     ' left unassigned.
                     If arr(10).IndexOf("Dry/Wet", StringComparison.OrdinalIgnoreCase) < 0 Then
                         Dim v2t As CustomKnob.v2tDelegate
@@ -117,20 +117,20 @@ Partial Public Class Form2
                                 Case Else
                                     v2t = Nothing
                             End Select
-                            RevNumUpDown(idx2) = New CustomKnob(150, 28, Integer.Parse(arr(11)), Integer.Parse(arr(12)), Color.Maroon, Color.White, Color.Pink, v2t, arr)
+                            RevParamKnob(idx2) = New CustomKnob(150, 28, Integer.Parse(arr(11)), Integer.Parse(arr(12)), Color.Maroon, Color.White, Color.Pink, v2t, arr)
                         Else
                             v2t = Nothing
-                            RevNumUpDown(idx2) = New CustomKnob(150, 28, Integer.Parse(arr(11)), Integer.Parse(arr(12)), Color.Navy, Color.White, Color.ForestGreen, v2t, arr)
+                            RevParamKnob(idx2) = New CustomKnob(150, 28, Integer.Parse(arr(11)), Integer.Parse(arr(12)), Color.Navy, Color.White, Color.ForestGreen, v2t, arr)
                         End If
 
                         ' This rebuilds the knob value from the two 7-bit bytes. For example,
                         ' bytes 2 and 44 give 2*128+44 = 300. Each offset from Ite equals the
                         ' address used when writing, 3+idx2*2.
-                        RevNumUpDown(idx2).Value = f1.DumpC(Ite + 3 + idx2 * 2) * 128 + f1.DumpC(Ite + 4 + idx2 * 2)
-                        RevPanel.Controls.Add(RevNumUpDown(idx2), 2, idx2 + 1)
+                        RevParamKnob(idx2).Value = f1.DumpC(Ite + 3 + idx2 * 2) * 128 + f1.DumpC(Ite + 4 + idx2 * 2)
+                        RevPanel.Controls.Add(RevParamKnob(idx2), 2, idx2 + 1)
                         ' This is attached after Value is set, so loading the dump value does not
                         ' echo a write.
-                        AddHandler RevNumUpDown(idx2).ValueChanged, AddressOf RevNumUpDown_ValueChanged
+                        AddHandler RevParamKnob(idx2).ValueChanged, AddressOf RevParamKnob_ValueChanged
                     Else
                         Dim nola As New Label
                         nola.Text = "Not Available"
@@ -144,7 +144,7 @@ Partial Public Class Form2
     Private Sub IsRevOn_CheckedChanged(sender As Object, e As EventArgs) Handles IsRevOn.CheckedChanged
         Dim sdata(2) As Byte
         ' Unchecked is 0 and Checked is 1, which matches the dump flag tested in DispRev.
-        sdata(0) = CInt(IsRevOn.CheckState)
+        sdata(0) = IsRevOn.CheckState
         f1.PutSysParam(&H30, &H41, &H46, sdata, 1)
         f1.PutSysParamMem(-1, &H30, &H41, &H46, sdata, 1)
     End Sub
@@ -207,12 +207,12 @@ Partial Public Class Form2
         DispRev()
     End Sub
 
-    Private Sub RevNumUpDown_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
+    Private Sub RevParamKnob_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
 
         Dim index As Integer
         Dim tvalue As Integer = e.Value
-        ' The position in RevNumUpDown gives the address 3+index*2.
-        index = Array.IndexOf(RevNumUpDown, sender)
+        ' The position in RevParamKnob gives the address 3+index*2.
+        index = Array.IndexOf(RevParamKnob, sender)
         Dim sdata(2) As Byte
         sdata(0) = Int(tvalue / 128)
         sdata(1) = tvalue Mod 128

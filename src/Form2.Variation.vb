@@ -89,7 +89,7 @@ Partial Public Class Form2
 
                     VarPanel.Controls.Add(lb, 1, i + 1)
                     f1.VarParamName(i) = Param(10)
-                    ' Dry/Wet parameters get a label instead of a knob, so their VarNumUpDown slot
+                    ' Dry/Wet parameters get a label instead of a knob, so their VarParamKnob slot
                     ' is not set here.
                     If Param(10).IndexOf("Dry/Wet", StringComparison.OrdinalIgnoreCase) < 0 Then
                         Dim v2t As CustomKnob.v2tDelegate
@@ -118,16 +118,16 @@ Partial Public Class Form2
                                 Case Else
                                     v2t = Nothing
                             End Select
-                            VarNumUpDown(i) = New CustomKnob(150, 28, Int32.Parse(Param(11)), Int32.Parse(Param(12)), Color.Maroon, Color.White, Color.Pink, v2t, Param)
+                            VarParamKnob(i) = New CustomKnob(150, 28, Int32.Parse(Param(11)), Int32.Parse(Param(12)), Color.Maroon, Color.White, Color.Pink, v2t, Param)
                         Else
                             v2t = Nothing
-                            VarNumUpDown(i) = New CustomKnob(150, 28, Int32.Parse(Param(11)), Int32.Parse(Param(12)), Color.Navy, Color.White, Color.ForestGreen, v2t, Param)
+                            VarParamKnob(i) = New CustomKnob(150, 28, Int32.Parse(Param(11)), Int32.Parse(Param(12)), Color.Navy, Color.White, Color.ForestGreen, v2t, Param)
                         End If
                         ' Each value spans two 7-bit bytes, high byte first. For example, bytes 1
                         ' and 16 give 144.
-                        VarNumUpDown(i).Value = f1.DumpC(j + 3 + i * 2) * 128 + f1.DumpC(j + 4 + i * 2)
-                        VarPanel.Controls.Add(VarNumUpDown(i), 2, i + 1)
-                        AddHandler VarNumUpDown(i).ValueChanged, AddressOf VarNumUpDown_ValueChanged
+                        VarParamKnob(i).Value = f1.DumpC(j + 3 + i * 2) * 128 + f1.DumpC(j + 4 + i * 2)
+                        VarPanel.Controls.Add(VarParamKnob(i), 2, i + 1)
+                        AddHandler VarParamKnob(i).ValueChanged, AddressOf VarParamKnob_ValueChanged
                     Else
                         lb = New Label
                         lb.Text = "Not Available"
@@ -201,9 +201,9 @@ Partial Public Class Form2
         ' The panel is rebuilt from the refreshed memory copy.
         DispVar()
     End Sub
-    Private Sub VarNumUpDown_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
+    Private Sub VarParamKnob_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim v = e.Value
-        Dim n = Array.IndexOf(VarNumUpDown, sender)
+        Dim n = Array.IndexOf(VarParamKnob, sender)
         Dim b(2) As Byte
         ' This splits the value the same way it was read. For example, 200 becomes 1 and 72, so
         ' values must stay below 16384.

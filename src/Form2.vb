@@ -182,11 +182,11 @@ Partial Public Class Form2
     Private Param2(15) As ENumericUpDown
     Private Ratio(15) As ENumericUpDown
     Private shouldNoteOnOff(15) As Boolean
-    Private ANumUpDown(23) As CustomKnob
-    Private BNumUpDown(23) As CustomKnob
-    Private RevNumUpDown(23) As CustomKnob
-    Private VarNumUpDown(23) As CustomKnob
-    Private MfxNumUpDown(23) As CustomKnob
+    Private InsAParamKnob(23) As CustomKnob
+    Private InsBParamKnob(23) As CustomKnob
+    Private RevParamKnob(23) As CustomKnob
+    Private VarParamKnob(23) As CustomKnob
+    Private MfxParamKnob(23) As CustomKnob
 
     ''' <summary>
     ''' components starts as Nothing on each new instance. It is the IContainer field used by the

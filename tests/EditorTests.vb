@@ -149,7 +149,7 @@ Public Class EditorTests
     Public Sub InsEffectPage()
         Dim f1 = Connect()
         Check(f1, -1, 2, Function(f2) f2.IsInsBOn, 1, "F0 43 10 7F 1C 02 30 4E 06 02 F7", &H30, &H4E, 6, 2)
-        Check(f1, 0, 2, Function(f2) Item(Of Control)(f2, "ANumUpDown", 0), 100, "F0 43 10 7F 1C 02 31 20 03 00 64 F7", &H31, &H20, 3, 0, 100)
+        Check(f1, 0, 2, Function(f2) Item(Of Control)(f2, "InsAParamKnob", 0), 100, "F0 43 10 7F 1C 02 31 20 03 00 64 F7", &H31, &H20, 3, 0, 100)
         Check(f1, 2, 2, Function(f2) f2.InsConnect, 2, "F0 43 10 7F 1C 02 31 02 3B 02 F7", &H31, 2, 59, 2)
         Release(f1)
     End Sub
@@ -157,14 +157,14 @@ Public Class EditorTests
     <Fact>
     Public Sub RevVarPage()
         Dim f1 = Connect()
-        Check(f1, -1, 3, Function(f2) Item(Of Control)(f2, "RevNumUpDown", 1), 80, "F0 43 10 7F 1C 02 30 41 05 00 50 F7", &H30, &H41, 5, 0, 80)
+        Check(f1, -1, 3, Function(f2) Item(Of Control)(f2, "RevParamKnob", 1), 80, "F0 43 10 7F 1C 02 30 41 05 00 50 F7", &H30, &H41, 5, 0, 80)
         Check(f1, -1, 3, Function(f2) f2.IsVarOn, 0, "F0 43 10 7F 1C 02 30 42 47 00 F7", &H30, &H42, 71, 0)
         ' Another reverb preset disposes the knobs it replaces; another variation type sends its ids.
         AddTypeC(f1)
         Dim old As Control = Nothing
         ClearLog()
         Edit(f1, -1, 3, Sub(f2)
-                            old = Item(Of Control)(f2, "RevNumUpDown", 0)
+                            old = Item(Of Control)(f2, "RevParamKnob", 0)
                             CType(f2.RevPanel.GetControlFromPosition(2, 0), ComboBox).SelectedIndex = 1
                             CType(f2.VarPanel.GetControlFromPosition(1, 0), ComboBox).SelectedIndex = 2
                         End Sub)
@@ -176,7 +176,7 @@ Public Class EditorTests
     <Fact>
     Public Sub MasterEffectPage()
         Dim f1 = Connect()
-        Check(f1, -1, 4, Function(f2) Item(Of Control)(f2, "MfxNumUpDown", 0), 64, "F0 43 10 7F 1C 02 30 46 03 00 40 F7", &H30, &H46, 3, 0, 64)
+        Check(f1, -1, 4, Function(f2) Item(Of Control)(f2, "MfxParamKnob", 0), 64, "F0 43 10 7F 1C 02 30 46 03 00 40 F7", &H30, &H46, 3, 0, 64)
         Check(f1, -1, 4, Function(f2) At(f2.MEQPanel, 0, 0), 70, "F0 43 10 7F 1C 02 30 45 00 46 F7", &H30, &H45, 0, 70)
         AddTypeC(f1)
         ClearLog()
