@@ -44,7 +44,7 @@ Public Class AlgorithmSelect
             f1 = CType(f2.Owner.Owner, Form1)
         End If
         Dim b(2) As Byte
-        b(0) = CByte(sender.Tag - 1)
+        b(0) = sender.Tag - 1
         f1.PutSysParam(&H48, f2.PartNo, 79, b, 1)
         f1.PutSysParamMem(f2.PartNo, &H48, f2.PartNo, 79, b, 1)
         AlChanged = True

@@ -78,7 +78,7 @@ Public Class ArpSearch
     Private Sub kbd_keyOn(ByVal sender As Object, ByVal e As keyOnOffEventargs)
         kbd.OnDisp(e.Note)
         ' Any nonzero Online value plays notes. The parameter sends in
-        ' PerfList_ItemSelectionChanged require Online to be exactly 1.
+        ' ArpList_ItemSelectionChanged require Online to be exactly 1.
         If Online Then
             Dim msg(2) As Byte
             msg(0) = &H90
@@ -88,7 +88,7 @@ Public Class ArpSearch
                 If shouldNoteOnOff(i) Then
                     ' The status byte is Note On plus the channel: channel 0 gives &H90, channel
                     ' 15 gives &H9F. The &H90 set above is always overwritten here.
-                    msg(0) = &H90 + CByte(i)
+                    msg(0) = &H90 + i
                     Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, msg, 3)
                 End If
             Next
@@ -106,7 +106,7 @@ Public Class ArpSearch
             msg(2) = 0
             For i = 0 To 15
                 If shouldNoteOnOff(i) Then
-                    msg(0) = &H90 + CByte(i)
+                    msg(0) = &H90 + i
                     Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, msg, 3)
                 End If
             Next
@@ -590,7 +590,7 @@ Public Class ArpSearch
         ActiveControl = Nothing
     End Sub
 
-    Private Sub PerfList_ItemSelectionChanged(sender As ListView, e As ListViewItemSelectionChangedEventArgs) Handles ArpList.ItemSelectionChanged
+    Private Sub ArpList_ItemSelectionChanged(sender As ListView, e As ListViewItemSelectionChangedEventArgs) Handles ArpList.ItemSelectionChanged
         ' ItemSelectionChanged also fires for the item being deselected. Requiring a selection
         ' skips that call, so the fields keep the last choice.
         If sender.SelectedItems.Count >= 1 Then
@@ -640,17 +640,17 @@ Public Class ArpSearch
         ActiveControl = Nothing
     End Sub
 
-    Private Sub PerfList_Click(sender As Object, e As EventArgs) Handles ArpList.Click
+    Private Sub ArpList_Click(sender As Object, e As EventArgs) Handles ArpList.Click
     End Sub
 
-    Private Sub CategorySearch_KeyPress(sender As Object, e As KeyPressEventArgs) Handles MyBase.KeyPress
+    Private Sub ArpSearch_KeyPress(sender As Object, e As KeyPressEventArgs) Handles MyBase.KeyPress
         'This is because Pressing Enter Key will cause Menu Action
         If e.KeyChar = Chr(13) Then
             e.Handled = True
         End If
     End Sub
 
-    Private Sub CategorySearch_KeyUp(sender As Object, e As KeyEventArgs) Handles MyBase.KeyUp
+    Private Sub ArpSearch_KeyUp(sender As Object, e As KeyEventArgs) Handles MyBase.KeyUp
         If e.KeyCode = Keys.Space Then
             ' Sent on key-up of Space from anywhere in the dialog, since KeyPreview routes keys to
             ' the form.
@@ -658,7 +658,7 @@ Public Class ArpSearch
         End If
     End Sub
 
-    Private Sub CategoruSearch_Click(sender As Object, e As EventArgs) Handles MyBase.Click
+    Private Sub ArpSearch_Click(sender As Object, e As EventArgs) Handles MyBase.Click
         ActiveControl = Nothing
     End Sub
 

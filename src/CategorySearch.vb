@@ -86,13 +86,13 @@ Public Class CategorySearch
         ' Offline, only the on-screen key is drawn and no MIDI is sent.
         If Online = 0 Then Exit Sub
         Dim MidiMessage(2) As Byte
-        MidiMessage = {&H90, CByte(e.Note), CByte(e.Velocity)}
+        MidiMessage = {&H90, e.Note, e.Velocity}
 
 
         For i = 0 To 15
             If (shouldNoteOnOff(i)) Then
                 ' The status byte is rebuilt for each flagged channel, e.g. channel 3 gives &H93.
-                MidiMessage(0) = CByte(&H90 + i)
+                MidiMessage(0) = &H90 + i
                 Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, MidiMessage, 3)
             End If
         Next
@@ -105,11 +105,11 @@ Public Class CategorySearch
         If Online = 0 Then Exit Sub
         Dim MidiMessage(2) As Byte
         ' Key off is sent as Note On with velocity 0, which MIDI treats as Note Off.
-        MidiMessage = {&H90, CByte(e.Note), 0}
+        MidiMessage = {&H90, e.Note, 0}
 
         For i = 0 To 15
             If (shouldNoteOnOff(i)) Then
-                MidiMessage(0) = CByte(&H90 + i)
+                MidiMessage(0) = &H90 + i
                 Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, MidiMessage, 3)
             End If
         Next
@@ -473,8 +473,6 @@ Public Class CategorySearch
 
     Private Sub SubCatSelect_SelectedIndexChanged(sender As Object, e As EventArgs)
 
-        Dim SelItem As Integer = sender.selectedIndex
-
         ' The category comes from the category box's current item. Only the subcategory is taken
         ' from the sender.
         Dim catSel As String = CategorySelect.SelectedItem
@@ -528,9 +526,9 @@ Public Class CategorySearch
                     ' A single part uses its own channel and MSB &H3F.
                     MidiMessage(0) = &HB0 : MidiMessage(1) = &H0 : MidiMessage(2) = &H40   'Bnk Sel MSB
                     Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, MidiMessage, 3)
-                    MidiMessage(1) = &H20 : MidiMessage(2) = CByte(Int(PN / 128))   'Bnk Sel LSB
+                    MidiMessage(1) = &H20 : MidiMessage(2) = Int(PN / 128)   'Bnk Sel LSB
                     Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, MidiMessage, 3)
-                    MidiMessage(0) = &HC0 : MidiMessage(1) = CByte(PN Mod 128)          'Pgm change
+                    MidiMessage(0) = &HC0 : MidiMessage(1) = PN Mod 128          'Pgm change
                     ' Program change carries only one data byte, so two bytes are sent.
                     Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, MidiMessage, 2)
 
@@ -544,9 +542,9 @@ Public Class CategorySearch
                     ' The channel is taken from the part, e.g. PartNo 2 gives &HB2 and &HC2.
                     MidiMessage(0) = &HB0 + PartNo : MidiMessage(1) = &H0 : MidiMessage(2) = &H3F   'Bnk Sel MSB
                     Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, MidiMessage, 3)
-                    MidiMessage(1) = &H20 : MidiMessage(2) = CByte(Int(PN / 128))   'Bnk Sel LSB
+                    MidiMessage(1) = &H20 : MidiMessage(2) = Int(PN / 128)   'Bnk Sel LSB
                     Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, MidiMessage, 3)
-                    MidiMessage(0) = &HC0 + PartNo : MidiMessage(1) = CByte(PN Mod 128)          'Pgm change
+                    MidiMessage(0) = &HC0 + PartNo : MidiMessage(1) = PN Mod 128          'Pgm change
                     Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, MidiMessage, 2)
 
                 End If
@@ -600,7 +598,7 @@ Public Class CategorySearch
         If e.KeyCode = Keys.Space Then f1.SendSpacekeyToCubase()
     End Sub
 
-    Private Sub CategoruSearch_Click(sender As Object, e As EventArgs) Handles Me.Click
+    Private Sub CategorySearch_Click(sender As Object, e As EventArgs) Handles Me.Click
         ' Clicking the form background leaves no control focused.
         ActiveControl = Nothing
     End Sub

@@ -109,7 +109,7 @@ Public Class Form1
     ''' Runs on each timer tick. It drains all pending input and mirrors incoming notes on the
     ''' on-screen keyboard.
     ''' </summary>
-    Private Sub Application_Idle(sender As Object, e As EventArgs)
+    Private Sub myTimer_Tick(sender As Object, e As EventArgs)
         Dim b(512) As Byte
         Dim len As Integer
         Dim note As Integer
@@ -396,9 +396,9 @@ Public Class Form1
         Next
         ActiveControl = BtnOpen
 
-        ' A 50 ms timer drives Application_Idle.
+        ' A 50 ms timer polls the MIDI input.
         myTimer = New System.Windows.Forms.Timer
-        AddHandler myTimer.Tick, AddressOf Application_Idle
+        AddHandler myTimer.Tick, AddressOf myTimer_Tick
         myTimer.Interval = 50
         myTimer.Enabled = True
         myTimer.Start()
@@ -604,7 +604,7 @@ Public Class Form1
     ''' Opens output and input by the same port name. Online becomes 1 for a recognised instrument
     ''' and 2 for any other device, which gets notes only.
     ''' </summary>
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOpen.Click
+    Private Sub BtnOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOpen.Click
         If Online <> 0 Then Exit Sub
         pMIDI1Out = MIDIOut_Open(PortSelect.Text)
         If pMIDI1Out = 0 Then Exit Sub
@@ -660,7 +660,7 @@ Public Class Form1
     Private Sub GetCurrentBuffer(part As Integer)
         If Online <> 1 Then Exit Sub
 
-        ' The poll timer is paused so Application_Idle cannot take the dump replies.
+        ' The poll timer is paused so myTimer_Tick cannot take the dump replies.
         myTimer.Stop()
 
         ' ダイアログの生成
@@ -677,10 +677,6 @@ Public Class Form1
         ElseIf result = DialogResult.Abort Then
             Dim ex As Exception = dialog.[Error]
             MessageBox.Show("エラー: " + ex.Message)
-            ' OKボタンによるダイアログの終了
-        ElseIf result = DialogResult.OK Then
-            Dim ret As Integer = CInt(dialog.Result)
-
         End If
         dialog.Dispose()
         ActiveControl = Nothing
@@ -860,9 +856,7 @@ CONT:
     Private Sub low_valuechanged(sender As Object, e As EventArgs)
         Dim msg(10) As Byte
         Dim msg1(10) As Byte
-        Dim ret As Integer
         Dim v As Integer
-        Dim db As Single
         Dim pup As Integer
 
         msg(0) = &HF0
@@ -898,15 +892,13 @@ CONT:
 
         v = sender.value
 
-        db = (v - &H40) * 12 / 32
-
         msg(7) = PartNo ' part no.
         msg(9) = v
 
         ' The message is sent only when Online is 1, but the cache update below runs in every
         ' state.
         If Online = 1 Then
-            ret = MIDIOut_PutMIDIMessage(pMIDI1Out, msg, 11)
+            MIDIOut_PutMIDIMessage(pMIDI1Out, msg, 11)
         End If
 
         msg1(9) = PartNo
@@ -925,9 +917,7 @@ CONT:
     Private Sub midd_valuechanged(sender As Object, e As EventArgs)
         Dim msg(10) As Byte
         Dim msg1(10) As Byte
-        Dim ret As Integer
         Dim v As Integer
-        Dim db As Single
         Dim pup As Integer
 
         msg(0) = &HF0
@@ -960,13 +950,11 @@ CONT:
 
         v = sender.value
 
-        db = (v - &H40) * 12 / 32
-
         msg(7) = PartNo ' part no.
         msg(9) = v
 
         If Online = 1 Then
-            ret = MIDIOut_PutMIDIMessage(pMIDI1Out, msg, 11)
+            MIDIOut_PutMIDIMessage(pMIDI1Out, msg, 11)
         End If
         msg1(9) = PartNo
         pup = ByteSearch(DumpP(PartNo), RecvLenP(PartNo), msg1, 11, 0)
@@ -983,9 +971,7 @@ CONT:
     Private Sub hi_valuechanged(sender As Object, e As EventArgs)
         Dim msg(10) As Byte
         Dim msg1(10) As Byte
-        Dim ret As Integer
         Dim v As Integer
-        Dim db As Single
         Dim pup As Integer
 
         msg(0) = &HF0
@@ -1016,12 +1002,11 @@ CONT:
         PartNo = Array.IndexOf(hi, sender)
 
         v = sender.value
-        db = (v - &H40) * 12 / 32
 
         msg(7) = PartNo ' part no.
         msg(9) = v
         If Online = 1 Then
-            ret = MIDIOut_PutMIDIMessage(pMIDI1Out, msg, 11)
+            MIDIOut_PutMIDIMessage(pMIDI1Out, msg, 11)
         End If
 
         msg1(9) = PartNo
@@ -1066,7 +1051,6 @@ CONT:
     Private Sub var_valuechanged(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim msg(10) As Byte
         Dim msg1(10) As Byte
-        Dim ret As Integer
         Dim v As Integer
         Dim pup As Integer
 
@@ -1103,7 +1087,7 @@ CONT:
         msg(9) = v
 
         If Online = 1 Then
-            ret = MIDIOut_PutMIDIMessage(pMIDI1Out, msg, 11)
+            MIDIOut_PutMIDIMessage(pMIDI1Out, msg, 11)
         End If
 
         msg1(9) = PartNo
@@ -1121,7 +1105,6 @@ CONT:
     Private Sub rev_valuechanged(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim msg(10) As Byte
         Dim msg1(10) As Byte
-        Dim ret As Integer
         Dim v As Integer
         Dim pup As Integer
 
@@ -1158,7 +1141,7 @@ CONT:
         msg(9) = v
 
         If Online = 1 Then
-            ret = MIDIOut_PutMIDIMessage(pMIDI1Out, msg, 11)
+            MIDIOut_PutMIDIMessage(pMIDI1Out, msg, 11)
         End If
 
         msg1(9) = PartNo
@@ -2205,7 +2188,7 @@ Cexit:
 
         wait = 100
 
-        ' The poll timer is stopped so that Application_Idle cannot consume the reply from the
+        ' The poll timer is stopped so that myTimer_Tick cannot consume the reply from the
         ' same input port.
         myTimer.Stop()
 
@@ -2377,7 +2360,8 @@ Cexit:
     ''' </summary>
     Public Sub SendSpacekeyToCubase()
         If (IsCubaseRunning) Then
-            SendMessage(hdl, MIDIIO_SYSXBUF, &H20, 0)
+            ' &H100 is WM_KEYDOWN and &H20 the space key.
+            SendMessage(hdl, &H100, &H20, 0)
         End If
     End Sub
 #End Region

@@ -3,7 +3,7 @@
 ''' </summary>
 Public Class Keyboard
 
-    Private Const whiteKeyWidth As Integer = 112
+    Private Const octaveWidth As Integer = 112
     Private _Key() As Boolean 'private shadow member
     Private _keyPict() As PictureBox
     Private _keyPictOn() As PictureBox
@@ -80,7 +80,7 @@ Public Class Keyboard
                     ' Octaves are 112 pixels apart (seven 16-pixel white keys), and the -224 puts
                     ' note 24 at x = 0. Black keys sit 10 pixels right of the white key they
                     ' follow. For example, note 25 gives 2 * 112 + 10 - 224 = 10.
-                    keyPictOn(i).Left = Int(i / 12) * whiteKeyWidth + 10 - 224
+                    keyPictOn(i).Left = Int(i / 12) * octaveWidth + 10 - 224
                     keyPictOn(i).Visible = False
                     Me.Controls.Add(keyPictOn(i))
                     keyPict(i) = New PictureBox()
@@ -90,7 +90,7 @@ Public Class Keyboard
                     keyPict(i).Top = 0
                     keyPict(i).Image = My.Resources.blackkey
                     keyPict(i).Top = 0
-                    keyPict(i).Left = Int(i / 12) * whiteKeyWidth + 10 - 224
+                    keyPict(i).Left = Int(i / 12) * octaveWidth + 10 - 224
                     Me.Controls.Add(keyPict(i))
 
                 Case 3
@@ -101,7 +101,7 @@ Public Class Keyboard
                     keyPictOn(i).Top = 0
                     keyPictOn(i).Image = My.Resources.blackkeyOn
                     keyPictOn(i).Top = 0
-                    keyPictOn(i).Left = Int(i / 12) * whiteKeyWidth + 16 + 10 - 224
+                    keyPictOn(i).Left = Int(i / 12) * octaveWidth + 16 + 10 - 224
                     keyPictOn(i).Visible = False
                     Me.Controls.Add(keyPictOn(i))
                     keyPict(i) = New PictureBox()
@@ -110,7 +110,7 @@ Public Class Keyboard
                     keyPict(i).SizeMode = PictureBoxSizeMode.AutoSize
                     keyPict(i).Top = 0
                     keyPict(i).Image = My.Resources.blackkey
-                    keyPict(i).Left = Int(i / 12) * whiteKeyWidth + 16 + 10 - 224
+                    keyPict(i).Left = Int(i / 12) * octaveWidth + 16 + 10 - 224
                     Me.Controls.Add(keyPict(i))
                 Case 6
                     keyPictOn(i) = New PictureBox()
@@ -120,7 +120,7 @@ Public Class Keyboard
                     keyPictOn(i).Top = 0
                     keyPictOn(i).Image = My.Resources.blackkeyOn
                     keyPictOn(i).Top = 0
-                    keyPictOn(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 3 + 10 - 224
+                    keyPictOn(i).Left = Int(i / 12) * octaveWidth + 16 * 3 + 10 - 224
                     keyPictOn(i).Visible = False
                     Me.Controls.Add(keyPictOn(i))
                     keyPict(i) = New PictureBox()
@@ -129,7 +129,7 @@ Public Class Keyboard
                     keyPict(i).SizeMode = PictureBoxSizeMode.AutoSize
                     keyPict(i).Top = 0
                     keyPict(i).Image = My.Resources.blackkey
-                    keyPict(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 3 + 10 - 224
+                    keyPict(i).Left = Int(i / 12) * octaveWidth + 16 * 3 + 10 - 224
                     Me.Controls.Add(keyPict(i))
 
                 Case 8
@@ -140,7 +140,7 @@ Public Class Keyboard
                     keyPictOn(i).Top = 0
                     keyPictOn(i).Image = My.Resources.blackkeyOn
                     keyPictOn(i).Top = 0
-                    keyPictOn(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 4 + 10 - 224
+                    keyPictOn(i).Left = Int(i / 12) * octaveWidth + 16 * 4 + 10 - 224
                     keyPictOn(i).Visible = False
                     Me.Controls.Add(keyPictOn(i))
                     keyPict(i) = New PictureBox()
@@ -149,7 +149,7 @@ Public Class Keyboard
                     keyPict(i).SizeMode = PictureBoxSizeMode.AutoSize
                     keyPict(i).Top = 0
                     keyPict(i).Image = My.Resources.blackkey
-                    keyPict(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 4 + 10 - 224
+                    keyPict(i).Left = Int(i / 12) * octaveWidth + 16 * 4 + 10 - 224
                     Me.Controls.Add(keyPict(i))
                 Case 10
                     keyPictOn(i) = New PictureBox()
@@ -159,7 +159,7 @@ Public Class Keyboard
                     keyPictOn(i).Top = 0
                     keyPictOn(i).Image = My.Resources.blackkeyOn
                     keyPictOn(i).Top = 0
-                    keyPictOn(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 5 + 10 - 224
+                    keyPictOn(i).Left = Int(i / 12) * octaveWidth + 16 * 5 + 10 - 224
                     keyPictOn(i).Visible = False
                     Me.Controls.Add(keyPictOn(i))
                     keyPict(i) = New PictureBox()
@@ -168,7 +168,7 @@ Public Class Keyboard
                     keyPict(i).SizeMode = PictureBoxSizeMode.AutoSize
                     keyPict(i).Top = 0
                     keyPict(i).Image = My.Resources.blackkey
-                    keyPict(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 5 + 10 - 224
+                    keyPict(i).Left = Int(i / 12) * octaveWidth + 16 * 5 + 10 - 224
                     Me.Controls.Add(keyPict(i))
             End Select
         Next i
@@ -182,7 +182,7 @@ Public Class Keyboard
                     keyPictOn(i).Top = 0
                     keyPictOn(i).Image = My.Resources.whiteKeyOn
                     keyPictOn(i).Top = 0
-                    keyPictOn(i).Left = Int(i / 12) * whiteKeyWidth - 224
+                    keyPictOn(i).Left = Int(i / 12) * octaveWidth - 224
                     keyPictOn(i).Visible = False
                     Me.Controls.Add(keyPictOn(i))
                     keyPict(i) = New PictureBox()
@@ -191,7 +191,7 @@ Public Class Keyboard
                     keyPict(i).SizeMode = PictureBoxSizeMode.AutoSize
                     keyPict(i).Top = 0
                     keyPict(i).Image = My.Resources.whiteKey
-                    keyPict(i).Left = Int(i / 12) * whiteKeyWidth - 224
+                    keyPict(i).Left = Int(i / 12) * octaveWidth - 224
                     Me.Controls.Add(keyPict(i))
                 Case 2
                     keyPictOn(i) = New PictureBox()
@@ -201,7 +201,7 @@ Public Class Keyboard
                     keyPictOn(i).Top = 0
                     keyPictOn(i).Image = My.Resources.whiteKeyOn
                     keyPictOn(i).Top = 0
-                    keyPictOn(i).Left = Int(i / 12) * whiteKeyWidth + 16 - 224
+                    keyPictOn(i).Left = Int(i / 12) * octaveWidth + 16 - 224
                     keyPictOn(i).Visible = False
                     Me.Controls.Add(keyPictOn(i))
                     keyPict(i) = New PictureBox()
@@ -210,7 +210,7 @@ Public Class Keyboard
                     keyPict(i).SizeMode = PictureBoxSizeMode.AutoSize
                     keyPict(i).Top = 0
                     keyPict(i).Image = My.Resources.whiteKey
-                    keyPict(i).Left = Int(i / 12) * whiteKeyWidth + 16 - 224
+                    keyPict(i).Left = Int(i / 12) * octaveWidth + 16 - 224
                     Me.Controls.Add(keyPict(i))
                 Case 4
                     keyPictOn(i) = New PictureBox()
@@ -220,7 +220,7 @@ Public Class Keyboard
                     keyPictOn(i).Top = 0
                     keyPictOn(i).Image = My.Resources.whiteKeyOn
                     keyPictOn(i).Top = 0
-                    keyPictOn(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 2 - 224
+                    keyPictOn(i).Left = Int(i / 12) * octaveWidth + 16 * 2 - 224
                     keyPictOn(i).Visible = False
                     Me.Controls.Add(keyPictOn(i))
                     keyPict(i) = New PictureBox()
@@ -229,7 +229,7 @@ Public Class Keyboard
                     keyPict(i).SizeMode = PictureBoxSizeMode.AutoSize
                     keyPict(i).Top = 0
                     keyPict(i).Image = My.Resources.whiteKey
-                    keyPict(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 2 - 224
+                    keyPict(i).Left = Int(i / 12) * octaveWidth + 16 * 2 - 224
                     Me.Controls.Add(keyPict(i))
                 Case 5
                     keyPictOn(i) = New PictureBox()
@@ -239,7 +239,7 @@ Public Class Keyboard
                     keyPictOn(i).Top = 0
                     keyPictOn(i).Image = My.Resources.whiteKeyOn
                     keyPictOn(i).Top = 0
-                    keyPictOn(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 3 - 224
+                    keyPictOn(i).Left = Int(i / 12) * octaveWidth + 16 * 3 - 224
                     keyPictOn(i).Visible = False
                     Me.Controls.Add(keyPictOn(i))
                     keyPict(i) = New PictureBox()
@@ -248,7 +248,7 @@ Public Class Keyboard
                     keyPict(i).SizeMode = PictureBoxSizeMode.AutoSize
                     keyPict(i).Top = 0
                     keyPict(i).Image = My.Resources.whiteKey
-                    keyPict(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 3 - 224
+                    keyPict(i).Left = Int(i / 12) * octaveWidth + 16 * 3 - 224
                     Me.Controls.Add(keyPict(i))
                 Case 7
                     keyPictOn(i) = New PictureBox()
@@ -258,7 +258,7 @@ Public Class Keyboard
                     keyPictOn(i).Top = 0
                     keyPictOn(i).Image = My.Resources.whitekeyOn
                     keyPictOn(i).Top = 0
-                    keyPictOn(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 4 - 224
+                    keyPictOn(i).Left = Int(i / 12) * octaveWidth + 16 * 4 - 224
                     keyPictOn(i).Visible = False
                     Me.Controls.Add(keyPictOn(i))
                     keyPict(i) = New PictureBox()
@@ -267,7 +267,7 @@ Public Class Keyboard
                     keyPict(i).SizeMode = PictureBoxSizeMode.AutoSize
                     keyPict(i).Top = 0
                     keyPict(i).Image = My.Resources.whitekey
-                    keyPict(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 4 - 224
+                    keyPict(i).Left = Int(i / 12) * octaveWidth + 16 * 4 - 224
                     Me.Controls.Add(keyPict(i))
                 Case 9
                     keyPictOn(i) = New PictureBox()
@@ -277,7 +277,7 @@ Public Class Keyboard
                     keyPictOn(i).Top = 0
                     keyPictOn(i).Image = My.Resources.whitekeyOn
                     keyPictOn(i).Top = 0
-                    keyPictOn(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 5 - 224
+                    keyPictOn(i).Left = Int(i / 12) * octaveWidth + 16 * 5 - 224
                     keyPictOn(i).Visible = False
                     Me.Controls.Add(keyPictOn(i))
                     keyPict(i) = New PictureBox()
@@ -286,7 +286,7 @@ Public Class Keyboard
                     keyPict(i).SizeMode = PictureBoxSizeMode.AutoSize
                     keyPict(i).Top = 0
                     keyPict(i).Image = My.Resources.whitekey
-                    keyPict(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 5 - 224
+                    keyPict(i).Left = Int(i / 12) * octaveWidth + 16 * 5 - 224
                     Me.Controls.Add(keyPict(i))
                 Case 11
                     keyPictOn(i) = New PictureBox()
@@ -296,7 +296,7 @@ Public Class Keyboard
                     keyPictOn(i).Top = 0
                     keyPictOn(i).Image = My.Resources.whitekeyOn
                     keyPictOn(i).Top = 0
-                    keyPictOn(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 6 - 224
+                    keyPictOn(i).Left = Int(i / 12) * octaveWidth + 16 * 6 - 224
                     keyPictOn(i).Visible = False
                     Me.Controls.Add(keyPictOn(i))
                     keyPict(i) = New PictureBox()
@@ -305,7 +305,7 @@ Public Class Keyboard
                     keyPict(i).SizeMode = PictureBoxSizeMode.AutoSize
                     keyPict(i).Top = 0
                     keyPict(i).Image = My.Resources.whitekey
-                    keyPict(i).Left = Int(i / 12) * whiteKeyWidth + 16 * 6 - 224
+                    keyPict(i).Left = Int(i / 12) * octaveWidth + 16 * 6 - 224
                     Me.Controls.Add(keyPict(i))
             End Select
         Next i
@@ -406,48 +406,48 @@ Public Class Keyboard
                 ' Offsets within one 112-pixel octave that starts at note 0 of the octave. Black
                 ' keys are 12 pixels wide, starting at 10, 26, 58, 74 and 90, which matches the
                 ' Left values set in New.
-                Select Case (xPos Mod whiteKeyWidth)
+                Select Case (xPos Mod octaveWidth)
                     Case 0 To 9
-                        note = Int(xPos / 112) * 12 + 0
+                        note = Int(xPos / octaveWidth) * 12 + 0
                     Case 10 To 21
-                        note = Int(xPos / 112) * 12 + 1
+                        note = Int(xPos / octaveWidth) * 12 + 1
                     Case 22 To 25
-                        note = Int(xPos / 112) * 12 + 2
+                        note = Int(xPos / octaveWidth) * 12 + 2
                     Case 26 To 37
-                        note = Int(xPos / 112) * 12 + 3
+                        note = Int(xPos / octaveWidth) * 12 + 3
                     Case 38 To 47
-                        note = Int(xPos / 112) * 12 + 4
+                        note = Int(xPos / octaveWidth) * 12 + 4
                     Case 48 To 57
-                        note = Int(xPos / 112) * 12 + 5
+                        note = Int(xPos / octaveWidth) * 12 + 5
                     Case 58 To 69
-                        note = Int(xPos / 112) * 12 + 6
+                        note = Int(xPos / octaveWidth) * 12 + 6
                     Case 70 To 73
-                        note = Int(xPos / 112) * 12 + 7
+                        note = Int(xPos / octaveWidth) * 12 + 7
                     Case 74 To 85
-                        note = Int(xPos / 112) * 12 + 8
+                        note = Int(xPos / octaveWidth) * 12 + 8
                     Case 86 To 89
-                        note = Int(xPos / 112) * 12 + 9
+                        note = Int(xPos / octaveWidth) * 12 + 9
                     Case 90 To 101
-                        note = Int(xPos / 112) * 12 + 10
+                        note = Int(xPos / octaveWidth) * 12 + 10
                     Case 102 To 111
-                        note = Int(xPos / 112) * 12 + 11
+                        note = Int(xPos / octaveWidth) * 12 + 11
                 End Select
             Else
-                Select Case (xPos Mod whiteKeyWidth)
+                Select Case (xPos Mod octaveWidth)
                     Case 0 To 0 + 15
-                        note = Int(xPos / 112) * 12 + 0
+                        note = Int(xPos / octaveWidth) * 12 + 0
                     Case 16 To 31
-                        note = Int(xPos / 112) * 12 + 2
+                        note = Int(xPos / octaveWidth) * 12 + 2
                     Case 32 To 32 + 15
-                        note = Int(xPos / 112) * 12 + 4
+                        note = Int(xPos / octaveWidth) * 12 + 4
                     Case 48 To 63
-                        note = Int(xPos / 112) * 12 + 5
+                        note = Int(xPos / octaveWidth) * 12 + 5
                     Case 64 To 64 + 15
-                        note = Int(xPos / 112) * 12 + 7
+                        note = Int(xPos / octaveWidth) * 12 + 7
                     Case 80 To 95
-                        note = Int(xPos / 112) * 12 + 9
+                        note = Int(xPos / octaveWidth) * 12 + 9
                     Case 96 To 96 + 15
-                        note = Int(xPos / 112) * 12 + 11
+                        note = Int(xPos / octaveWidth) * 12 + 11
 
                 End Select
             End If

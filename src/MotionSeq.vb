@@ -143,7 +143,7 @@ Public Class MotionSeq
                 ' same offset.
                 SplitCnt = f1.DumpC(SA + 23)
             Else
-                Sysex1(8) = &H31 : Sysex1(9) = CByte(Row - 1)
+                Sysex1(8) = &H31 : Sysex1(9) = Row - 1
                 ADD0 = f1.ByteSearch(f1.DumpP(Row - 1), RecvLenP(Row - 1), Sysex1, 11)
                 If (ADD0 = -1) Then
                     MsgBox("MS data Not found")
@@ -179,7 +179,7 @@ Public Class MotionSeq
                     SA = ADD0 + 11
                     SplitCnt = f1.DumpC(SA + 16 * i)
                 Else
-                    Sysex1(8) = &H31 : Sysex1(9) = CByte(16 + Row - 1)
+                    Sysex1(8) = &H31 : Sysex1(9) = 16 + Row - 1
                     ADD0 = f1.ByteSearch(f1.DumpP(Row - 1), RecvLenP(Row - 1), Sysex1, 11)
                     If (ADD0 = -1) Then
                         MsgBox("MS data Not found")
@@ -225,11 +225,11 @@ Public Class MotionSeq
     ''' section.
     ''' </summary>
     Private Sub CaBtn_Click(sender As Button, e As EventArgs)
-        Dim I As Integer, Form2 As Form2
+        Dim I As Integer, f2 As Form2
         I = Array.IndexOf(CaBtn, sender)
         f1.PartNo = I - 1
         f1.lastTab = 1
-        Form2 = New Form2
+        f2 = New Form2
         If f1.PartNo = -1 Then
             f1.PartType = "Common"
         Else
@@ -237,8 +237,8 @@ Public Class MotionSeq
             ' A part without a type opens no dialog and leaves the form as it is.
             If f1.PartType = "" Then Exit Sub
         End If
-        Form2.ShowDialog(Me)
-        Form2.Dispose() : Form2 = Nothing
+        f2.ShowDialog(Me)
+        f2.Dispose() : f2 = Nothing
         ' The tree and switches are rebuilt after the dialog closes, so they show the dumps as
         ' they now stand.
         MSDisp()
@@ -274,7 +274,7 @@ Public Class MotionSeq
         If Silent Then Exit Sub
         Dim Dt2(2) As Byte
         ' The index 0 to 7 is sent as is, while the box shows it as 1 to 8.
-        Dt2(0) = CByte(sender.SelectedIndex)
+        Dt2(0) = sender.SelectedIndex
         f1.PutSysParam(&H30, &H48, &H1, Dt2, 1)
         f1.PutSysParamMem(-1, &H30, &H48, &H1, Dt2, 1)
     End Sub
@@ -293,8 +293,8 @@ Public Class MotionSeq
             f1.PutSysParamMem(-1, &H30, &H4E, 23, Dt, 1)
         Else
             ' A part writes into its own dump through PartNo, while -1 selects the common dump.
-            f1.PutSysParam(&H31, CByte(PartNo), 116, Dt, 1)
-            f1.PutSysParamMem(PartNo, &H31, CByte(PartNo), 116, Dt, 1)
+            f1.PutSysParam(&H31, PartNo, 116, Dt, 1)
+            f1.PutSysParamMem(PartNo, &H31, PartNo, 116, Dt, 1)
         End If
     End Sub
     Private Sub MSLaneSw_CheckedChanged(sender As CheckBox, e As EventArgs)
@@ -303,7 +303,7 @@ Public Class MotionSeq
         Dim Dt(2) As Byte
         ' Lane boxes are stored four per row, so the index divided by 4 gives the row, and row 0
         ' is Common. For index 9, row 2 gives PartNo 1 (Part 2) and lane 1.
-        PartNo = CInt(Int(Array.IndexOf(MSLaneSw, sender) / 4) - 1)
+        PartNo = Int(Array.IndexOf(MSLaneSw, sender) / 4) - 1
         lane = Array.IndexOf(MSLaneSw, sender) Mod 4
 
         If sender.CheckState = 0 Then
@@ -323,11 +323,11 @@ Public Class MotionSeq
         If PartNo = -1 Then
             ' Each lane takes 16 bytes in its block, so lane 3 is written at offset 48. These
             ' offsets must match the ones MSDisp reads.
-            f1.PutSysParam(&H30, &H49, CByte(lane * 16), Dt, 1)
-            f1.PutSysParamMem(-1, &H30, &H49, CByte(lane * 16), Dt, 1)
+            f1.PutSysParam(&H30, &H49, lane * 16, Dt, 1)
+            f1.PutSysParamMem(-1, &H30, &H49, lane * 16, Dt, 1)
         Else
-            f1.PutSysParam(&H31, CByte(16 + PartNo), CByte(lane * 16), Dt, 1)
-            f1.PutSysParamMem(PartNo, &H31, CByte(16 + PartNo), CByte(lane * 16), Dt, 1)
+            f1.PutSysParam(&H31, 16 + PartNo, lane * 16, Dt, 1)
+            f1.PutSysParamMem(PartNo, &H31, 16 + PartNo, lane * 16, Dt, 1)
         End If
     End Sub
 
@@ -464,7 +464,7 @@ Public Class MotionSeq
         For Part = 0 To 15
             For MS = 0 To 3
                 Dim chk As Boolean = False
-                Sysex1(8) = &H38 : Sysex1(9) = CByte(Part)
+                Sysex1(8) = &H38 : Sysex1(9) = Part
                 ADD0 = f1.ByteSearch(f1.DumpP(Part), RecvLenP(Part), Sysex1, 11)
                 ' A part whose first block is missing is skipped with no message, unlike Common.
                 ' Its MotionSeq nodes are added only when the second block is found as well.
@@ -474,7 +474,7 @@ Public Class MotionSeq
                         ctrl = f1.DumpP(Part)(SA + I * 9) : val = (f1.DumpP(Part)(SA + I * 9 + 1) * 128) + f1.DumpP(Part)(SA + I * 9 + 2)
                         If ctrl = MS + 18 Then chk = True
                     Next I
-                    Sysex1(8) = &H38 : Sysex1(9) = CByte(16 + Part)
+                    Sysex1(8) = &H38 : Sysex1(9) = 16 + Part
                     ADD0 = f1.ByteSearch(f1.DumpP(Part), RecvLenP(Part), Sysex1, 11)
                     If (ADD0 <> -1) Then
                         SA = ADD0 + 11
@@ -541,7 +541,7 @@ Public Class MotionSeq
         Next I
 
         For Part = 0 To 15
-            Sysex1(8) = &H38 : Sysex1(9) = CByte(Part)
+            Sysex1(8) = &H38 : Sysex1(9) = Part
             ADD0 = f1.ByteSearch(f1.DumpP(Part), RecvLenP(Part), Sysex1, 11)
             If ADD0 <> -1 Then
                 SA = ADD0 + 11
@@ -569,7 +569,7 @@ Public Class MotionSeq
                         Next
                     End If
                 Next I
-                Sysex1(8) = &H38 : Sysex1(9) = CByte(16 + Part)
+                Sysex1(8) = &H38 : Sysex1(9) = 16 + Part
                 ADD0 = f1.ByteSearch(f1.DumpP(Part), RecvLenP(Part), Sysex1, 11)
                 If (ADD0 <> -1) Then
                     SA = ADD0 + 11
@@ -606,10 +606,10 @@ Public Class MotionSeq
         Dim Data(2) As Byte
         kbd.OnDisp(e.Note)
         If Online = 0 Then Exit Sub
-        Data(0) = &H90 : Data(1) = CByte(e.Note) : Data(2) = CByte(e.Velocity)
+        Data(0) = &H90 : Data(1) = e.Note : Data(2) = e.Velocity
         For Partno As Integer = 0 To 15
             If shouldNoteOnOff(Partno) = True Then
-                Data(0) = CByte(&H90 + Partno)
+                Data(0) = &H90 + Partno
                 MIDIOut_PutMIDIMessage(f1.pMIDI1Out, Data, 3)
             End If
         Next Partno
@@ -619,10 +619,10 @@ Public Class MotionSeq
         kbd.OffDisp(e.Note)
         If Online = 0 Then Exit Sub
         ' A note-on with velocity 0 is taken as a note-off in MIDI.
-        Data(0) = &H90 : Data(1) = CByte(e.Note) : Data(2) = 0
+        Data(0) = &H90 : Data(1) = e.Note : Data(2) = 0
         For Partno As Integer = 0 To 15
             If shouldNoteOnOff(Partno) = True Then
-                Data(0) = CByte(&H90 + Partno)
+                Data(0) = &H90 + Partno
                 MIDIOut_PutMIDIMessage(f1.pMIDI1Out, Data, 3)
             End If
         Next Partno

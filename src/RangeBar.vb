@@ -178,7 +178,6 @@ Public Class RangeBar
         ' MousePosition is read instead of the event args because this handler also serves the two
         ' labels, whose own coordinates are offset from this control.
         Dim point_x As Integer = Me.PointToClient(MousePosition).X
-        Dim point_y As Integer = Me.PointToClient(MousePosition).Y
         ' The pointer in value units. With Width 204, min 0 and max-min 100, x 102 maps to 51.
         Dim point_v As Double = min + (point_x * (max - min)) / (Me.Width - 4)
         ' Picks the handle nearer the pointer. A tie goes to handle 2, but with both handles on one
@@ -209,7 +208,6 @@ Public Class RangeBar
         If (MouseButtons And Windows.Forms.MouseButtons.Left) = Windows.Forms.MouseButtons.Left Then
 
             Dim point_x As Integer = Me.PointToClient(MousePosition).X
-            Dim point_y As Integer = Me.PointToClient(MousePosition).Y
             Dim args As RangeBarEventArgs
             If target = 1 Then
                 Value1 = min + (point_x * (max - min)) / (Me.Width - 4)

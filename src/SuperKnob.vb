@@ -248,7 +248,7 @@ CAExit:
         Next
 
         Dim Rc As Integer
-        Dim GP2 As Integer = 11
+        Dim HeaderLength As Integer = 11
         Dim P2 As Integer = 0
 
         ' The matched bytes form an 11-byte SysEx header starting with F0. Bytes 8 and 9 are the
@@ -256,7 +256,7 @@ CAExit:
         ' search finds nothing.
         Dim id1() As Byte = {&HF0, &H43, 0, &H7F, &H1C, &HFF, &HFF, ProductId, &H30, &H4B, 0}
         Dim id2() As Byte = {&HF0, &H43, 0, &H7F, &H1C, &HFF, &HFF, ProductId, &H30, &H51, 0}
-        Rc = f1.ByteSearch(f1.DumpC, RecvLenC, id1, GP2, 0)
+        Rc = f1.ByteSearch(f1.DumpC, RecvLenC, id1, HeaderLength, 0)
         ' Without the common block nothing is built, and the tree stays empty.
         If Rc = -1 Then
             MsgBox("Control SuperKnob data Not found")
@@ -319,7 +319,7 @@ CAExit:
         id2(8) = 48
         id2(9) = 81
 
-        P2 = f1.ByteSearch(f1.DumpC, RecvLenC, id2, GP2, 0)
+        P2 = f1.ByteSearch(f1.DumpC, RecvLenC, id2, HeaderLength, 0)
         ' If this block is missing, the tree is left unadded and the part pass is skipped.
         If P2 = -1 Then
             MsgBox("Control Asgn data Not found")
@@ -354,7 +354,7 @@ CAExit:
         id2(8) = 48
         id2(9) = 82
 
-        P2 = f1.ByteSearch(f1.DumpC, RecvLenC, id2, GP2, 0)
+        P2 = f1.ByteSearch(f1.DumpC, RecvLenC, id2, HeaderLength, 0)
         If P2 = -1 Then
             MsgBox("Control Asgn data Not found")
             Exit Sub
@@ -388,8 +388,8 @@ CAExit:
             id2(8) = &H38
             ' Part blocks are addressed &H38/p3 and &H38/16+p3, and each is searched in that
             ' part's own dump. The second block is only read when the first is found.
-            id2(9) = CByte(p3)
-            Rc2 = f1.ByteSearch(f1.DumpP(p3), RecvLenP(p3), id2, GP2, 0)
+            id2(9) = p3
+            Rc2 = f1.ByteSearch(f1.DumpP(p3), RecvLenP(p3), id2, HeaderLength, 0)
             If Rc2 <> -1 Then
                 Rc2 += 11
                 For d2 As Integer = 0 To 12
@@ -429,8 +429,8 @@ CAExit:
                 Next
 
                 id2(8) = &H38
-                id2(9) = CByte(16 + p3)
-                Rc2 = f1.ByteSearch(f1.DumpP(p3), RecvLenP(p3), id2, GP2, 0)
+                id2(9) = 16 + p3
+                Rc2 = f1.ByteSearch(f1.DumpP(p3), RecvLenP(p3), id2, HeaderLength, 0)
                 If Rc2 <> -1 Then
                     Rc2 += 11
                     For d2 As Integer = 13 To 15
@@ -469,8 +469,8 @@ CAExit:
     End Sub
     Private Sub SKValue_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim Data(2) As Byte
-        ' Knob range is 0..127, so CByte cannot overflow.
-        Data(0) = CByte(e.Value)
+        ' Knob range is 0..127, so the value always fits in a Byte.
+        Data(0) = e.Value
         SKNode.Text = "SuperKnob (V=" + SKValue.Value.ToString() + " LED=" + SKLED.Text + ")"
         f1.PutSysParam(&H30, &H4B, &H0, Data, 1)
         f1.PutSysParamMem(-1, &H30, &H4B, &H0, Data, 1)
@@ -478,14 +478,14 @@ CAExit:
         ' channel 1, controller &H5F, carrying the knob value. It is sent only when online.
         Data(0) = &HB0
         Data(1) = &H5F
-        Data(2) = CByte(e.Value)
+        Data(2) = e.Value
         If Online <> 0 Then
             Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, Data, 3)
         End If
     End Sub
     Private Sub SKLED_SelectedIndexChanged(sender As ComboBox, e As EventArgs)
         Dim Data(2) As Byte
-        Data(0) = CByte(sender.SelectedIndex)
+        Data(0) = sender.SelectedIndex
         SKNode.Text = "SuperKnob (V=" + SKValue.Value.ToString() + " LED=" + SKLED.Text + ")"
         f1.PutSysParam(&H30, &H4B, 17, Data, 1)
         f1.PutSysParamMem(-1, &H30, &H4B, 17, Data, 1)
@@ -500,40 +500,40 @@ CAExit:
             Data(0) = 1
             AsgnKnob(ix).ForeColor = Color.Gray
         End If
-        f1.PutSysParam(&H30, &H4B, CByte(19 + ix), Data, 1)
-        f1.PutSysParamMem(-1, &H30, &H4B, CByte(19 + ix), Data, 1)
+        f1.PutSysParam(&H30, &H4B, 19 + ix, Data, 1)
+        f1.PutSysParamMem(-1, &H30, &H4B, 19 + ix, Data, 1)
     End Sub
     Private Sub SKV1_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim Data(2) As Byte
         Dim ix As Integer = Array.IndexOf(SKV1, sender)
-        Data(0) = CByte(e.Value)
+        Data(0) = e.Value
         ' The stored pair is kept so the node text can show both ends when only one changes.
         SuperKnobValue1(ix) = e.Value
         AsgnKnobText(ix) = "AsgnKnob" + (ix + 1).ToString() + " (" + SuperKnobValue1(ix).ToString() + " to " + SuperKnobValue2(ix).ToString() + ")"
         AsgnKnob(ix).Text = AsgnKnobText(ix)
-        f1.PutSysParam(&H30, &H4B, CByte(1 + ix * 2), Data, 1)
-        f1.PutSysParamMem(-1, &H30, &H4B, CByte(1 + ix * 2), Data, 1)
+        f1.PutSysParam(&H30, &H4B, 1 + ix * 2, Data, 1)
+        f1.PutSysParamMem(-1, &H30, &H4B, 1 + ix * 2, Data, 1)
     End Sub
     Private Sub SKV2_ValueChanged(sender As CustomKnob, e As CustomKnobEventArgs)
         Dim Data(2) As Byte
         Dim ix As Integer = Array.IndexOf(SKV2, sender)
-        Data(0) = CByte(e.Value)
+        Data(0) = e.Value
         SuperKnobValue2(ix) = e.Value
         AsgnKnobText(ix) = "AsgnKnob" + (ix + 1).ToString() + " (" + SuperKnobValue1(ix).ToString() + " to " + SuperKnobValue2(ix).ToString() + ")"
         AsgnKnob(ix).Text = AsgnKnobText(ix)
-        f1.PutSysParam(&H30, &H4B, CByte(2 + ix * 2), Data, 1)
-        f1.PutSysParamMem(-1, &H30, &H4B, CByte(2 + ix * 2), Data, 1)
+        f1.PutSysParam(&H30, &H4B, 2 + ix * 2, Data, 1)
+        f1.PutSysParamMem(-1, &H30, &H4B, 2 + ix * 2, Data, 1)
     End Sub
     Private Sub kbd_keyOn(sender As Object, e As keyOnOffEventargs)
         kbd.OnDisp(e.Note)
 
         If Online Then
-            Dim Data() As Byte = {&H90, CByte(e.Note), CByte(e.Velocity)}
+            Dim Data() As Byte = {&H90, e.Note, e.Velocity}
             For i As Integer = 0 To 15
                 If shouldNoteOnOff(i) Then
                     ' Each part with a type receives the note on its own channel: part index i
                     ' uses status &H90+i, which is channel i+1.
-                    Data(0) = CByte(&H90 + i)
+                    Data(0) = &H90 + i
                     Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, Data, 3)
                 End If
             Next
@@ -544,10 +544,10 @@ CAExit:
         If Online Then
             ' A Note On with velocity 0 is the MIDI-standard way to end a note, so this acts as
             ' Note Off on every channel that received the Note On.
-            Dim Data() As Byte = {&H90, CByte(e.Note), 0}
+            Dim Data() As Byte = {&H90, e.Note, 0}
             For i As Integer = 0 To 15
                 If shouldNoteOnOff(i) Then
-                    Data(0) = CByte(&H90 + i)
+                    Data(0) = &H90 + i
                     Form1.MIDIOut_PutMIDIMessage(f1.pMIDI1Out, Data, 3)
                 End If
             Next

@@ -458,7 +458,7 @@ Public Class WaveSearch
     ''' even when offline. Online, the waveform number goes out as two 7-bit bytes; only the first 2
     ''' of the 17-byte buffer are sent.
     ''' </summary>
-    Private Sub PerfList_ItemSelectionChanged(ByVal sender As ListView, ByVal e As ListViewItemSelectionChangedEventArgs) Handles WaveformList.ItemSelectionChanged
+    Private Sub WaveformList_ItemSelectionChanged(ByVal sender As ListView, ByVal e As ListViewItemSelectionChangedEventArgs) Handles WaveformList.ItemSelectionChanged
 
         If sender.SelectedItems.Count >= 1 Then
 
@@ -469,15 +469,13 @@ Public Class WaveSearch
             Me.SelectedSubCategory.Text = sender.SelectedItems(0).SubItems(3).Text
 
             Dim paramSetRequest(16) As Byte
-            Dim WNum As Integer
 
             Me.Changed = True                                  'パッチが変更になったかどうか
 
             If Online = 1 Then
-                WNum = Integer.Parse(Me.SelectedNo.Text) - 1
                 ' High byte is the number divided by 128, rounded down, and the low byte is the
                 ' remainder. For example, "0300" gives 2 and 44.
-                paramSetRequest(0) = CInt(Int(Integer.Parse(Me.SelectedNo.Text) / 128))
+                paramSetRequest(0) = Int(Integer.Parse(Me.SelectedNo.Text) / 128)
                 paramSetRequest(1) = Integer.Parse(Me.SelectedNo.Text) Mod 128
 
                 ' Drum parts address by part and key, and other parts by element and part. Both
@@ -514,12 +512,12 @@ Public Class WaveSearch
 
     End Sub
 
-    Private Sub PerfList_Click(ByVal sender As Object, ByVal e As EventArgs) Handles WaveformList.Click
+    Private Sub WaveformList_Click(ByVal sender As Object, ByVal e As EventArgs) Handles WaveformList.Click
 
 
     End Sub
 
-    Private Sub CategorySearch_KeyPress(sender As Object, e As KeyPressEventArgs) Handles Me.KeyPress
+    Private Sub WaveSearch_KeyPress(sender As Object, e As KeyPressEventArgs) Handles Me.KeyPress
         ' With KeyPreview on, the form sees Enter from any control first. Marking it handled stops
         ' the character reaching the focused control, while SearchText_KeyUp still runs the
         ' search.
@@ -529,14 +527,14 @@ Public Class WaveSearch
         End If
     End Sub
 
-    Private Sub CategorySearch_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
+    Private Sub WaveSearch_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
         ' KeyPreview makes Space anywhere in this dialog go to f1.SendSpacekeyToCubase.
         If e.KeyCode = Keys.Space Then
             f1.SendSpacekeyToCubase()
         End If
     End Sub
 
-    Private Sub CategoruSearch_Click(sender As Object, e As EventArgs) Handles MyBase.Click
+    Private Sub WaveSearch_Click(sender As Object, e As EventArgs) Handles MyBase.Click
         Me.ActiveControl = Nothing
     End Sub
 

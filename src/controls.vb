@@ -166,7 +166,6 @@ Public Class CustomKnob
     End Sub
     Private Sub Me_MouseMove(sender As Object, e As EventArgs)
         If (Control.MouseButtons And MouseButtons.Left) = MouseButtons.Left Then
-            Dim X As Integer = PointToClient(MousePosition).X
             Dim Y As Integer = PointToClient(MousePosition).Y
             ' A drag of 150 pixels covers the whole range, and moving up raises the value. It is
             ' measured from the value at mouse-down, so rounding does not build up. With range 0
