@@ -2583,11 +2583,11 @@ Cexit:
 
         i = StartIndex
         While (i <= StartIndex + Len - 1)
-            sum1 = (sum1 + CInt(ByteArray(i))) Mod 128
+            sum1 = (sum1 + ByteArray(i)) Mod 128
             i = i + 1
         End While
 
-        Return CByte((128 - sum1) Mod 128)
+        Return (128 - sum1) Mod 128
     End Function
 
     ''' <summary>
