@@ -265,15 +265,19 @@ End Class
 
 ''' <summary>
 ''' Empties a panel that is built anew and disposes what it held, with the controls' window handles
-''' and handlers; Controls.Clear() alone only detaches them.
+''' and handlers; Controls.Clear() alone only detaches them. A removed control may be the one whose
+''' event rebuilds the panel, so on a shown panel they are disposed once that event has returned.
 ''' </summary>
 Public Module ControlCollectionDisposal
     <Runtime.CompilerServices.Extension>
     Public Sub ClearAndDispose(controls As Control.ControlCollection)
         Dim removed() As Control = controls.Cast(Of Control).ToArray()
         controls.Clear()
-        For Each c As Control In removed
-            c.Dispose()
-        Next
+        Dim disposeRemoved As Action = Sub() Array.ForEach(removed, Sub(c) c.Dispose())
+        If controls.Owner.IsHandleCreated Then
+            controls.Owner.BeginInvoke(disposeRemoved)
+        Else
+            disposeRemoved()
+        End If
     End Sub
 End Module

@@ -63,7 +63,7 @@ Public Class EditorTests
                               old = find(f2)
                               f2.CBPartNo.SelectedItem = other
                           End Sub)
-        Return old.IsDisposed
+        Return WaitFor(Function() old.IsDisposed)
     End Function
 
     <Fact>
@@ -168,7 +168,7 @@ Public Class EditorTests
                             CType(f2.RevPanel.GetControlFromPosition(2, 0), ComboBox).SelectedIndex = 1
                             CType(f2.VarPanel.GetControlFromPosition(1, 0), ComboBox).SelectedIndex = 2
                         End Sub)
-        Assert.True(old.IsDisposed)
+        Assert.True(WaitFor(Function() old.IsDisposed))
         Assert.Contains("F0 43 10 7F 1C 02 30 42 00 00 02 F7", Sent())
         Release(f1)
     End Sub
@@ -178,6 +178,17 @@ Public Class EditorTests
         Dim f1 = Connect()
         Check(f1, -1, 4, Function(f2) Item(Of Control)(f2, "MfxParamKnob", 0), 64, "F0 43 10 7F 1C 02 30 46 03 00 40 F7", &H30, &H46, 3, 0, 64)
         Check(f1, -1, 4, Function(f2) At(f2.MEQPanel, 0, 0), 70, "F0 43 10 7F 1C 02 30 45 00 46 F7", &H30, &H45, 0, 70)
+        ' Down on the open type list: the panel is rebuilt while the list's own key handling runs.
+        Dim shown As String = Nothing
+        ClearLog()
+        Edit(f1, -1, 4, Sub(f2)
+                            Dim list = CType(f2.MfxPanel.GetControlFromPosition(1, 0), ComboBox)
+                            list.DroppedDown = True
+                            Invoke(list, "OnKeyDown", New KeyEventArgs(Keys.Down))
+                            shown = f2.MfxPanel.GetControlFromPosition(1, 0).Text
+                        End Sub)
+        Assert.Contains("F0 43 10 7F 1C 02 30 46 00 00 01 F7", Sent())
+        Assert.Equal("Sample Sample Effect B", shown)
         AddTypeC(f1)
         ClearLog()
         Edit(f1, -1, 4, Sub(f2) CType(f2.MfxPanel.GetControlFromPosition(1, 0), ComboBox).SelectedIndex = 2)
