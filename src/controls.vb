@@ -266,14 +266,21 @@ End Class
 ''' <summary>
 ''' Empties a panel that is built anew and disposes what it held, with the controls' window handles
 ''' and handlers; Controls.Clear() alone only detaches them. A removed control may be the one whose
-''' event rebuilds the panel, so on a shown panel they are disposed once that event has returned.
+''' event rebuilds the panel, so on a shown panel they are disposed once that event has returned,
+''' and the focus one of them holds goes first to the control at its index in the rebuilt panel
+''' (a panel of an editor closed meanwhile is disposed and holds none).
 ''' </summary>
 Public Module ControlCollectionDisposal
     <Runtime.CompilerServices.Extension>
     Public Sub ClearAndDispose(controls As Control.ControlCollection)
         Dim removed() As Control = controls.Cast(Of Control).ToArray()
         controls.Clear()
-        Dim disposeRemoved As Action = Sub() Array.ForEach(removed, Sub(c) c.Dispose())
+        Dim disposeRemoved As Action = Sub()
+                                           For i As Integer = 0 To removed.Length - 1
+                                               If removed(i).ContainsFocus AndAlso i < controls.Count Then controls(i).Focus()
+                                               removed(i).Dispose()
+                                           Next
+                                       End Sub
         If controls.Owner.IsHandleCreated Then
             controls.Owner.BeginInvoke(disposeRemoved)
         Else

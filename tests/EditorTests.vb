@@ -178,17 +178,23 @@ Public Class EditorTests
         Dim f1 = Connect()
         Check(f1, -1, 4, Function(f2) Item(Of Control)(f2, "MfxParamKnob", 0), 64, "F0 43 10 7F 1C 02 30 46 03 00 40 F7", &H30, &H46, 3, 0, 64)
         Check(f1, -1, 4, Function(f2) At(f2.MEQPanel, 0, 0), 70, "F0 43 10 7F 1C 02 30 45 00 46 F7", &H30, &H45, 0, 70)
-        ' Down on the open type list: the panel is rebuilt while the list's own key handling runs.
+        ' Down on the open type list: the panel is rebuilt while the list's own key handling runs,
+        ' and the focus the list held goes to the rebuilt list.
         Dim shown As String = Nothing
+        Dim focused As Boolean
         ClearLog()
         Edit(f1, -1, 4, Sub(f2)
                             Dim list = CType(f2.MfxPanel.GetControlFromPosition(1, 0), ComboBox)
+                            list.Focus()
                             list.DroppedDown = True
                             Invoke(list, "OnKeyDown", New KeyEventArgs(Keys.Down))
-                            shown = f2.MfxPanel.GetControlFromPosition(1, 0).Text
+                            Dim rebuilt = f2.MfxPanel.GetControlFromPosition(1, 0)
+                            shown = rebuilt.Text
+                            focused = WaitFor(Function() list.IsDisposed) AndAlso rebuilt.Focused
                         End Sub)
         Assert.Contains("F0 43 10 7F 1C 02 30 46 00 00 01 F7", Sent())
         Assert.Equal("Sample Sample Effect B", shown)
+        Assert.True(focused)
         AddTypeC(f1)
         ClearLog()
         Edit(f1, -1, 4, Sub(f2) CType(f2.MfxPanel.GetControlFromPosition(1, 0), ComboBox).SelectedIndex = 2)
